@@ -1,0 +1,353 @@
+using System;
+using System.Collections.Generic;
+using System.Runtime.InteropServices;
+
+namespace Dalnolix.Melrerix.Service
+{
+    public partial class VspService : IDisposable
+    {
+        public delegate void ConnectionStatusChangeHandler(CxStatus status);
+        public event ConnectionStatusChangeHandler OnConnectionStatusChange;
+
+        public delegate void VariablesUpdatedHandler();
+        public event VariablesUpdatedHandler OnVariablesUpdated;
+
+        public delegate void PFdoStatusUpdatedHandler();
+        public event PFdoStatusUpdatedHandler OnPFdoStatusUpdated;
+
+        public delegate void PFdoFinishedHandler([MarshalAs(UnmanagedType.U1)] bool Cancel);
+        public event PFdoFinishedHandler OnPFdoFinished;
+
+        public enum CxStatus
+        {
+            Desconectado,
+            Conectado,
+            Conectando,
+            Desconectando,
+        }
+
+
+
+
+        public enum TipoDeSensor
+        {
+            None,
+            Acerenometro,
+            Velocimetro,
+            Proximidad,
+            Otro,
+        }
+
+        public enum TipoDeVariable
+        {
+            Acl,
+            Vel,
+            Des,
+            Env,
+            DesAmp,
+            DesFase,
+            Pos,
+            VarRms,
+            VarPap,
+            VarMed,
+        }
+
+        /// <summary>
+        /// This is the Win32 value for THREAD_PRIORITY_TIME_CRITICAL.
+        /// </summary>
+        private const int THREAD_PRIORITY_TIME_CRITICAL = 15;
+
+        private unsafe void*
+            m_ThreadReadyEvent,
+            m_ThreadEndEvent,
+            m_ReadTimer,
+            m_FdoInitEvent,
+            m_FdoReadyEvent,
+            m_FdoStopEvent,
+            m_FdoStatusTimer,
+            m_VspThreadHnd,
+            m_FdoThreadHnd;
+
+        private uint m_IP;
+        private uint m_VspSocket;
+
+        private unsafe _RTL_CRITICAL_SECTION* m_VspLock;
+        private unsafe _RTL_CRITICAL_SECTION* m_SckLock;
+        private unsafe _RTL_CRITICAL_SECTION* m_RwpLock;
+
+        private CxStatus m_ConnectionStatus;
+
+        private uint m_VspChnCount;
+
+        private unsafe StrVspFdoK* m_VspK;
+        private unsafe StrVspVariables* m_VspVars;
+
+        private List<Entities.FdoConfig> m_PFdoCfg;
+
+
+        unsafe private void ReleaseResources()
+        {
+            // Disconnect still uses the critical sections, so it must run before they are deleted.
+            Disconnect();
+
+            Module1.DeleteCriticalSection(m_RwpLock);
+            Module1.DeleteCriticalSection(m_SckLock);
+            Module1.DeleteCriticalSection(m_VspLock);
+
+            Module1.delete(m_RwpLock);
+            Module1.delete(m_SckLock);
+            Module1.delete(m_VspLock);
+
+            Module1.CloseHandle(m_FdoStatusTimer);
+            Module1.CloseHandle(m_FdoStopEvent);
+            Module1.CloseHandle(m_FdoReadyEvent);
+            Module1.CloseHandle(m_FdoInitEvent);
+            Module1.CloseHandle(m_ReadTimer);
+            Module1.CloseHandle(m_ThreadReadyEvent);
+            Module1.CloseHandle(m_ThreadEndEvent);
+
+            Module1.delete(m_VspVars);
+            Module1.delete(m_VspK);
+        }
+
+        unsafe public void Disconnect()
+        {
+            Module1.EnterCriticalSection(m_VspLock);
+
+            if (m_VspThreadHnd != null)
+            {
+                Module1.EnterCriticalSection(m_SckLock);
+
+                // The end event is signalled before the socket is closed, so the read thread sees
+                // the stop request once its socket call fails.
+                Module1.SetEvent(m_ThreadEndEvent);
+
+                UInt32 sock = m_VspSocket;
+                if (sock != UInt32.MaxValue)
+                {
+                    Module1.closesocket(sock);
+                    // UInt32.MaxValue marks "no socket", so a second Disconnect never closes the
+                    // same handle twice.
+                    m_VspSocket = UInt32.MaxValue;
+                }
+
+                Module1.LeaveCriticalSection(m_SckLock);
+            }
+            Module1.LeaveCriticalSection(m_VspLock);
+        }
+
+        public CxStatus ConnectionStatus
+        {
+            get { return m_ConnectionStatus; }
+        }
+
+        public UInt32 Modelo
+        {
+            get
+            {
+                // The model number is the channel count times 100, so 4 channels give 400.
+                return m_VspChnCount * 100;
+            }
+        }
+
+        unsafe public float GetFrecuenciaDeMuestreo()
+        {
+            // The sampling frequency is the first float of m_VspK.
+            return *(float*)m_VspK;
+        }
+
+        [return: MarshalAs(UnmanagedType.U1)]
+        unsafe public bool GetVin(ref float Value)
+        {
+            // The byte at offset 0 is the valid flag for the float at offset 4. GetTrgRpm uses the
+            // same pattern at offsets 8 and 12.
+            byte* pData = (byte*)m_VspVars;
+            Value = *(float*)(pData + 4);
+            return *pData != 0;
+        }
+
+        [return: MarshalAs(UnmanagedType.U1)]
+        unsafe public bool GetTrgRpm(ref float Value)
+        {
+            byte* pData = (byte*)m_VspVars;
+            Value = *(float*)(pData + 12);
+            return *(pData + 8) != 0;
+        }
+
+        public int GetChnCount()
+        {
+            return (int)m_VspChnCount;
+        }
+
+        unsafe public TipoDeSensor GetChnTipoDeSensor(int ChnIdx)
+        {
+            if ((uint)ChnIdx >= 8)
+            {
+                return TipoDeSensor.None;
+            }
+
+            byte* pData = (byte*)m_VspVars;
+            // The sensor types are eight 4-byte ints at bytes 16 to 47. The ready flags follow at
+            // 48 to 55.
+            return (TipoDeSensor)(*(int*)(pData + 16 + ChnIdx * 4));
+        }
+
+        [return: MarshalAs(UnmanagedType.U1)]
+        unsafe public bool GetChnReady(int ChnIdx)
+        {
+            if ((uint)ChnIdx >= 8)
+            {
+                return false;
+            }
+
+            byte* pData = (byte*)m_VspVars;
+            return *(pData + 48 + ChnIdx) != 0;
+        }
+
+        [return: MarshalAs(UnmanagedType.U1)]
+        unsafe public bool GetChnBias(ref float Value, int ChnIdx)
+        {
+            if ((uint)ChnIdx >= 8)
+            {
+                return false;
+            }
+
+            byte* pData = (byte*)m_VspVars;
+            // The bias valid flags are at bytes 56 to 63 and the bias floats at 64 to 95.
+            Value = *(float*)(pData + 64 + ChnIdx * 4);
+            return *(pData + 56 + ChnIdx) != 0;
+        }
+
+        [return: MarshalAs(UnmanagedType.U1)]
+        unsafe public bool GetVariable(ref float Value, int ChnIdx, TipoDeVariable VarIdx)
+        {
+            // Both bounds are fixed, at 8 channels and 10 variables, not m_VspChnCount. The uint
+            // casts also reject negative indexes.
+            if ((uint)ChnIdx >= 8 || (uint)VarIdx >= 10)
+            {
+                return false;
+            }
+
+            byte* pData = (byte*)m_VspVars;
+            // Ten variables per channel. For example, channel 2 with Vel gives idx 21, a value at
+            // byte 260 and its valid flag at byte 117.
+            int idx = ChnIdx * 10 + (int)VarIdx;
+            Value = *(float*)(pData + 176 + idx * 4);
+            return *(pData + 96 + idx) != 0;
+        }
+
+        public List<Entities.FdoConfig> PFdoCfg
+        {
+            get
+            {
+                return m_PFdoCfg;
+            }
+
+            set
+            {
+                m_PFdoCfg = value;
+            }
+        }
+
+
+        [return: MarshalAs(UnmanagedType.U1)]
+        unsafe public bool PFdoStart()
+        {
+            //Si el hilo de control progfdo no esta libre (listo), no se puede iniciar el progfdo.
+            if (Module1.WaitForSingleObject(m_FdoReadyEvent, 0) != 0)
+            {
+                foreach (var it in m_PFdoCfg)
+                {
+                    it.m_Resultado = 1;
+                    it.m_Estado = 3;
+                }
+                return false;
+            }
+
+            foreach (var it in m_PFdoCfg)
+                it.m_Estado = 1;
+
+            // The stop event is cleared before the run is released, so a PFdoStop left over from
+            // an earlier run cannot cancel this one.
+            Module1.ResetEvent(m_FdoStopEvent);
+            Module1.SetEvent(m_FdoInitEvent);
+
+            return true;
+        }
+
+        unsafe public void PFdoStop()
+        {
+            Module1.SetEvent(m_FdoStopEvent);
+        }
+
+
+        [return: MarshalAs(UnmanagedType.U1)]
+        unsafe private bool RWPRead(UInt32 direccion, UInt16 cantidad, void* datos)
+        {
+            Module1.EnterCriticalSection(m_RwpLock);
+            // RWPReadLock and RWPWriteLock expect m_RwpLock to be held, so bus reads and writes
+            // never interleave.
+            bool ret = RWPReadLock(direccion, cantidad, datos);
+            Module1.LeaveCriticalSection(m_RwpLock);
+            return ret;
+        }
+
+        [return: MarshalAs(UnmanagedType.U1)]
+        unsafe private bool RWPWrite(UInt32 direccion, UInt16 cantidad, void* datos)
+        {
+            Module1.EnterCriticalSection(m_RwpLock);
+            bool ret = RWPWriteLock(direccion, cantidad, datos);
+            Module1.LeaveCriticalSection(m_RwpLock);
+            return ret;
+        }
+
+        unsafe private void VspFdoSetResultado(int Value)
+        {
+            foreach (var it in m_PFdoCfg)
+            {
+                // Entries already in state 3 keep their first result. The status event still fires
+                // even when nothing changed.
+                if (it.m_Estado != 3)
+                {
+                    it.m_Resultado = Value;
+                    it.m_Estado = 3;
+                }
+
+            }
+
+            if (OnPFdoStatusUpdated != null)
+                OnPFdoStatusUpdated();
+        }
+
+
+
+
+        unsafe internal void VspThreadMotor()
+        {
+            Module1.SetThreadPriority(Module1.GetCurrentThread(), THREAD_PRIORITY_TIME_CRITICAL);
+
+            Module1.SetEvent(m_ThreadReadyEvent);
+
+            do
+            {
+                // VspMotor runs at least once, even if the end event is already set. After that it
+                // runs about once per second until Disconnect signals the event.
+                VspMotor();
+            } while (Module1.WaitForSingleObject(m_ThreadEndEvent, 1000) != 0);
+        }
+
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
+        {
+            if (disposing)
+                ReleaseResources();
+        }
+
+        public void Dispose()
+        {
+            this.Dispose(true);
+            GC.SuppressFinalize(this);
+        }
+        internal static VspService m_ThreadParameter = null;
+        internal static unsafe _RTL_CRITICAL_SECTION* m_ThreadLock = (_RTL_CRITICAL_SECTION*)0x0;
+    }
+}
