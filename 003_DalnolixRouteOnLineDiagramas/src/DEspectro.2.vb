@@ -78,10 +78,10 @@ Partial Public Class DEspectro
         Get
             ' The main spectrum's name is stored in row 0, column 1 of m_RefNombre, and the
             ' reference's name in row 1, column 1.
-            Nombre = m_RefNombre.Item(0, 1)
+            Nombre = m_RefNombre.Texto(0, 1)
         End Get
         Set(ByVal value As String)
-            m_RefNombre.Item(0, 1) = value
+            m_RefNombre.Texto(0, 1) = value
         End Set
     End Property
 
@@ -179,14 +179,13 @@ Partial Public Class DEspectro
     End Property
     <Localizable(True)> Public Property RefNombre() As String
         Get
-            RefNombre = m_RefNombre.Item(1, 1)
+            RefNombre = m_RefNombre.Texto(1, 1)
         End Get
         Set(ByVal value As String)
-            m_RefNombre.Item(1, 1) = value
+            m_RefNombre.Texto(1, 1) = value
         End Set
     End Property
 
-    <Localizable(True)> Public Property WheelZoomEnabled() As Boolean
 
     'Zoom Control 
 

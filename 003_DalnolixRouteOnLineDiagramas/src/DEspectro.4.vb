@@ -729,7 +729,7 @@ Partial Public Class DEspectro
                 For fila As Integer = 0 To T.Filas - 1
                     ' Yact advances only for visible rows, so hidden rows leave no gap.
                     If T.FilaVisibles(fila) = True Then
-                        g.DrawString(T.Datos(fila, columna), Preferencias.Fuente, Bs, _
+                        g.DrawString(T.Texto(fila, columna), Preferencias.Fuente, Bs, _
                                         New RectangleF(XL, Yact, CSng(NF), CSng(Hfila)), SF)
                         Yact += Hfila
                     End If

@@ -24,7 +24,7 @@ Partial Public Class DEspectro
         Dim EspWidthFrecSinUnd As Integer = g.MeasureString(FrecSinUndToString(m_Fsup, DeltaFrec, 4) + " ", Preferencias.Fuente).Width
         Dim EspWidthOrden As Integer = g.MeasureString(OrdenToString(m_Fsup, DeltaFrec, 4) + " ", Preferencias.Fuente).Width
         Dim EspWidthAmp, EspWidthAmpSinUnd As Integer
-        If m_EscalaAmp = EEscalasAmplitud.Lineal Then
+        If m_EscalaAmp = EscAmp.Lineal Then
             EspWidthAmp = g.MeasureString(ValorConUnidadToString(m_EjeYMax, 4) + " ", Preferencias.Fuente).Width
             EspWidthAmpSinUnd = g.MeasureString(ValorSinUnidadToString(m_EjeYMax, 4) + " ", Preferencias.Fuente).Width
         Else
@@ -357,7 +357,7 @@ Partial Public Class DEspectro
     ''' Grafico.
     ''' </summary>
     Private Sub CheckMousePosition(ByVal e As MouseEventArgs)
-        If m_SelectorStatus <> ESelectorEstados.NotMoving Or m_CursorMoviendo Or m_CursorBandasFrecMoviendo _
+        If m_SelectorStatus <> ESelectorEstados.Nada Or m_CursorMoviendo Or m_CursorBandasFrecMoviendo _
             Or m_CursorBandasDeltaMoviendo Or m_CursorArmMoviendo Then
             m_MousePosicion = EMousePlace.Grafico
         ElseIf e.X < m_Xmin AndAlso e.X >= 0 And e.Y >= m_Margen And e.Y <= Me.Height - m_Margen Then
@@ -501,7 +501,7 @@ Partial Public Class DEspectro
     ''' </summary>
     Private Function SelectorMouseDown(ByVal e As MouseEventArgs) As Boolean
         If Not m_SelectorVisible Then Return False
-        If m_SelectorStatus <> ESelectorEstados.NotMoving Then Return False
+        If m_SelectorStatus <> ESelectorEstados.Nada Then Return False
         If e.X < m_Xmin Or e.X > m_Xmax Or e.Y < m_Ymin Or e.Y > m_Ymax Then Return False
 
         Dim Xqr1 As Integer = GetXFromFrec(m_SelectorFinf)
@@ -531,7 +531,7 @@ Partial Public Class DEspectro
     ''' </summary>
     Private Function SelectorMouse(ByVal e As MouseEventArgs) As Boolean
         If Not m_SelectorVisible Then Return False
-        If m_SelectorStatus = ESelectorEstados.NotMoving Then Return False
+        If m_SelectorStatus = ESelectorEstados.Nada Then Return False
         If m_SelectorStatus = ESelectorEstados.ModificandoFrec1 Then
             SetSelectorFinf(GetFrecFromX(e.X))
         ElseIf m_SelectorStatus = ESelectorEstados.ModificandoFrec2 Then

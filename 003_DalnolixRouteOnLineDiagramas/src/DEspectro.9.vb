@@ -150,6 +150,7 @@ Partial Public Class DEspectro
 
     Public Enum UndFrec
         Hz
+        Hertz = Hz
         Cpm
     End Enum
 

@@ -677,8 +677,6 @@ Partial Public Class DEspectro
 #Region " Propiedades Cambio de Escala "
 
     Dim m_ActualizarEnable As Integer = 0
-    Const MF_WIDTH As Single = 150  'Ancho para el MediumFont usado como Fuente comun de los componentes del control.
-    Const MF_HEIGHT As Single = 92.7! 'Alto para el MediumFont usado como Fuente comun de los componentes del control.
 
 #End Region
 
