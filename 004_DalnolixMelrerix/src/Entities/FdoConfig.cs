@@ -18,7 +18,9 @@ namespace Dalnolix.Melrerix.Entities
 			None,
 			Midiendo,
 			Transmitiendo,
-			Terminado
+			Terminado,
+			Inicio = None,
+			Transmitido = Terminado
 		}
 
 		public enum ResultadoDeMedicion
@@ -38,7 +40,23 @@ namespace Dalnolix.Melrerix.Entities
 			ComunicatioError,
 			MeasureTimeOut,
 			OverFlow,
-			MeasureCancel
+			MeasureCancel,
+			MedicionCompleta = Ok,
+			ErrorDeInicio = PFdoStartError,
+			ErrorDeInstrumentacion = VspDesconectado,
+			ErrorDeCanalDeshabilitado = VspChnDisable,
+			ErrorDeTipoDeSensor = VspSnsError,
+			ErrorDeFrecuenciaDeMuestreo = VspFsAdError,
+			ErrorDeCanalNoDefinido = CfgChnError,
+			ErrorDeDisponibilidadDeCanal = CfgChnNotAvalable,
+			ErrorDeDisponibilidadDeVariable = CfgVarError,
+			ErrorDeDisponibilidadDeFrecuencia = CfgFsError,
+			ErrorDeMemoriaInsuficiente = CfgMemError,
+			ErrorDeFallaDeSensor = ChnNotready,
+			ErrorDeCommunicacion = ComunicatioError,
+			ErrorDeTiempoDeMedicion = MeasureTimeOut,
+			ErrorDeRango = OverFlow,
+			Cancelado = MeasureCancel,
 		}
 
 		internal int m_Canal;

@@ -24,6 +24,9 @@ namespace Dalnolix.Melrerix.Service
             Conectado,
             Conectando,
             Desconectando,
+            Connected = Conectado,
+            Connecting = Conectando,
+            Disconnected = Desconectado,
         }
 
 
@@ -36,6 +39,8 @@ namespace Dalnolix.Melrerix.Service
             Velocimetro,
             Proximidad,
             Otro,
+            Deshabilitado = None,
+            Acelerometro = Acerenometro,
         }
 
         public enum TipoDeVariable
@@ -50,6 +55,10 @@ namespace Dalnolix.Melrerix.Service
             VarRms,
             VarPap,
             VarMed,
+            Aceleracion = Acl,
+            Velocidad = Vel,
+            Desplazamiento = Des,
+            Envolvente = Env,
         }
 
         /// <summary>
@@ -89,6 +98,12 @@ namespace Dalnolix.Melrerix.Service
         {
             // Disconnect still uses the critical sections, so it must run before they are deleted.
             Disconnect();
+            // The threads still use what is freed below, so they are waited for first.
+            if (m_VspThreadHnd != null)
+            {
+                Module1.WaitForSingleObject(m_VspThreadHnd, Module1.INFINITE);
+                Module1.WaitForSingleObject(m_FdoThreadHnd, Module1.INFINITE);
+            }
 
             Module1.DeleteCriticalSection(m_RwpLock);
             Module1.DeleteCriticalSection(m_SckLock);
