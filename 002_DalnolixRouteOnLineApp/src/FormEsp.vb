@@ -376,12 +376,12 @@ Public Class FormEsp
         ' Permitir cambiar la escala si es posible
         Select Case DEsp.MousePosicion
 
-            Case DEspectro.EMousePlace.AmpY
+            Case DEspectro.EMousePlace.EjeY
 
                 ' Changiar la escala de amplitud
                 SetEscalaAmp()
 
-            Case DEspectro.EMousePlace.Frec
+            Case DEspectro.EMousePlace.EjeFrec
 
                 ' Cambiar la escala de frecuencia
                 SetEscalaFrec()
@@ -414,59 +414,59 @@ Public Class FormEsp
         ' Determinar la visibilidad de los elementos
 
         ' Escala de Frecuencia
-        TSMI_EscFrec_Cambiar.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Frec)
-        TSMI_EscFrec_Ajustar.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Frec)
+        TSMI_EscFrec_Cambiar.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeFrec)
+        TSMI_EscFrec_Ajustar.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeFrec)
 
         ' Escala de Amplitud
-        TSMI_EscY_Cambiar.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.AmpY)
-        TSMI_EscY_Ajustar.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.AmpY)
+        TSMI_EscY_Cambiar.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeY)
+        TSMI_EscY_Ajustar.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeY)
 
         ' Opciones de Cursor
-        TSMI_Cursor.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp)
-        TSMI_CursorDeArmonicos.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp)
-        TSMI_CursorDeBandas.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp)
-        TSMI_CursorDePicos.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp)
+        TSMI_Cursor.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico)
+        TSMI_CursorDeArmonicos.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico)
+        TSMI_CursorDeBandas.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico)
+        TSMI_CursorDePicos.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico)
 
         ' Separador 1
-        TSS_CM_Separador1.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp) _
-                                    Or (DEsp.MousePosicion = DEspectro.EMousePlace.Frec) _
-                                    Or (DEsp.MousePosicion = DEspectro.EMousePlace.AmpY)
+        TSS_CM_Separador1.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico) _
+                                    Or (DEsp.MousePosicion = DEspectro.EMousePlace.EjeFrec) _
+                                    Or (DEsp.MousePosicion = DEspectro.EMousePlace.EjeY)
 
         ' Opciones de Selector
-        TSMI_Selector.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp)
-        TSMI_Zoom.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp)
+        TSMI_Selector.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico)
+        TSMI_Zoom.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico)
 
         ' Opciones Comunes
-        TSMI_AjustarEscalas.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp)
+        TSMI_AjustarEscalas.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico)
         ' Zoom Más and Zoom Menos are offered only over the amplitude axis.
-        TSMI_ZoomMas.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.AmpY)
-        TSMI_ZoomMenos.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.AmpY)
+        TSMI_ZoomMas.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeY)
+        TSMI_ZoomMenos.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeY)
 
         ' Separador 2
-        TSS_CM_Separador2.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp) _
-                                    Or (DEsp.MousePosicion = DEspectro.EMousePlace.AmpY)
+        TSS_CM_Separador2.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico) _
+                                    Or (DEsp.MousePosicion = DEspectro.EMousePlace.EjeY)
 
 
         ' Opciones Especiales
-        TSMI_AjustarCursor.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp)
-        TSMI_AjustarRpm.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Esp)
+        TSMI_AjustarCursor.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico)
+        TSMI_AjustarRpm.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Grafico)
 
-        TSMI_VerEscalaDeOrdenes.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.ArmX) _
-                                          Or (DEsp.MousePosicion = DEspectro.EMousePlace.Frec)
+        TSMI_VerEscalaDeOrdenes.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeOrden) _
+                                          Or (DEsp.MousePosicion = DEspectro.EMousePlace.EjeFrec)
 
 
         ' Determinar Escala de Frecuencia
-        TSMI_EscalaFrecHz.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Frec) _
+        TSMI_EscalaFrecHz.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeFrec) _
                                     And (DEsp.UnidadF = DEspectro.UndFrec.CPM)
 
-        TSMI_EscalaFrecCPM.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.Frec) _
+        TSMI_EscalaFrecCPM.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeFrec) _
                                      And (DEsp.UnidadF = DEspectro.UndFrec.Hertz)
 
         ' Determinar Escala de Amplitud
-        TSMI_EscalaAmpLog.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.AmpY) _
+        TSMI_EscalaAmpLog.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeY) _
                                     And (DEsp.EscalaAmp = DEspectro.EscAmp.Lineal)
 
-        TSMI_EscalaAmpLin.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.AmpY) _
+        TSMI_EscalaAmpLin.Visible = (DEsp.MousePosicion = DEspectro.EMousePlace.EjeY) _
                                     And (DEsp.EscalaAmp = DEspectro.EscAmp.Logaritmica)
 
         ' Escala de Frecuencia y Amplitud

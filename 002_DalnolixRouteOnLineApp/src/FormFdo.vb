@@ -147,10 +147,10 @@ Public Class FormFdo
     ' A double-click opens a scale dialog only over an axis and only when samples exist. Over the
     ' plot area it does nothing.
     If AutoEscalarEnable() Then
-      If DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Y Then
+      If DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.EjeY Then
         SetEscalaY()
 
-      ElseIf DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.X Then
+      ElseIf DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.EjeX Then
         SetEscalaX()
 
       End If
@@ -164,21 +164,21 @@ Public Class FormFdo
 #Region " Menú Contextual "
 
   Private Sub CM_Fdo_Opening(ByVal sender As Object, e As System.ComponentModel.CancelEventArgs) Handles CM_Fdo.Opening
-    TSMI_EscX_Cambiar.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.X)
-    TSMI_EscX_Ajustar.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.X)
-    TSMI_EscY_Cambiar.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Y)
-    TSMI_EscY_Ajustar.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Y)
-    TSMI_CursorPrincipal.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.G)
-    TSMI_CursorSecundario.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.G)
-    TSMI_CursorPeriodico.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.G)
+    TSMI_EscX_Cambiar.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.EjeX)
+    TSMI_EscX_Ajustar.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.EjeX)
+    TSMI_EscY_Cambiar.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.EjeY)
+    TSMI_EscY_Ajustar.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.EjeY)
+    TSMI_CursorPrincipal.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Grafico)
+    TSMI_CursorSecundario.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Grafico)
+    TSMI_CursorPeriodico.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Grafico)
     ' On the X axis every item below the separator is hidden, so the separator is shown only for
     ' the plot area and the Y axis.
-    TSMI_Separador.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.G) Or (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Y)
-    TSMI_Selector.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.G)
-    TSMI_Zoom.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.G)
-    TSMI_AjustarEscalas.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.G)
-    TSMI_ZoomMas.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Y)
-    TSMI_ZoomMenos.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Y)
+    TSMI_Separador.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Grafico) Or (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.EjeY)
+    TSMI_Selector.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Grafico)
+    TSMI_Zoom.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Grafico)
+    TSMI_AjustarEscalas.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.Grafico)
+    TSMI_ZoomMas.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.EjeY)
+    TSMI_ZoomMenos.Visible = (DFdo.MousePosicion = Diagramas.DFormaDeOnda.EMousePlace.EjeY)
 
     ' Cursores
     TSMI_CursorPrincipal.Checked = DFdo.CursorPpalVisible

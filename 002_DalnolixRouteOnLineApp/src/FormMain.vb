@@ -656,7 +656,7 @@ Public Class FormMain
                 Case VcrService.TipoDeErrores.ReadError
                     MsgBox(String.Format("No se pudo leer el archivo {0}.", IO.Path.GetFileName(FileName)), MsgBoxStyle.Critical, AppService.Name)
                     Return
-                Case VcrService.TipoDeErrores.LayoutError
+                Case VcrService.TipoDeErrores.TypeError
                     MsgBox(String.Format("El formato del archivo {0} es inválido.", IO.Path.GetFileName(FileName)), MsgBoxStyle.Critical, AppService.Name)
                     Return
                 Case Else
@@ -792,7 +792,7 @@ Public Class FormMain
             Select Case VcrService.LastError
                 Case VcrService.TipoDeErrores.WriteError
                     MsgBox(String.Format("No se pudo escribir el archivo {0}.", IO.Path.GetFileName(FileName)), MsgBoxStyle.Critical, AppService.Name)
-                Case VcrService.TipoDeErrores.LayoutError
+                Case VcrService.TipoDeErrores.TypeError
                     MsgBox(String.Format("El formato del archivo {0} es inválido.", IO.Path.GetFileName(FileName)), MsgBoxStyle.Critical, AppService.Name)
                 Case Else
                     MsgBox(String.Format("Error al escribir el archivo {0}.", IO.Path.GetFileName(FileName)), MsgBoxStyle.Critical, AppService.Name)

@@ -1372,7 +1372,7 @@ Partial Public Class FormVspMedir
     ''' Spectrum frequencies map to sample rates from 24000 down to 93.75, each half of the one
     ''' before. Any other value returns -1, and the analysis is rejected.
     ''' </summary>
-    Private Shared Function AnlEspGetFs(ByVal frec As Integer) As Single
+    Friend Shared Function AnlEspGetFs(ByVal frec As Integer) As Single
         Select Case frec
             Case 10000
                 AnlEspGetFs = 24000.0F
@@ -1400,7 +1400,7 @@ Partial Public Class FormVspMedir
     ''' <summary>
     ''' Raw-waveform frequencies map to the same rates. 187 and 93 stand for 187.5 and 93.75.
     ''' </summary>
-    Private Shared Function AnlFdoGetFs(ByVal frec As Integer) As Single
+    Friend Shared Function AnlFdoGetFs(ByVal frec As Integer) As Single
         Select Case frec
             Case 24000
                 AnlFdoGetFs = 24000.0F
