@@ -1,0 +1,58 @@
+Imports System.Reflection
+
+''' <summary>Reaches the forms' private members, and answers the modal windows they open.</summary>
+Public Module Ui
+
+    Private Const Any As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+
+    Public Function Member(ByVal Obj As Object, ByVal Name As String) As Object
+        Dim T As Type = Obj.GetType()
+        Do
+            Dim P = T.GetProperty(Name, Any Or BindingFlags.DeclaredOnly)
+            If P IsNot Nothing Then Return P.GetValue(Obj)
+            Dim F = T.GetField(Name, Any Or BindingFlags.DeclaredOnly)
+            If F IsNot Nothing Then Return F.GetValue(Obj)
+            T = T.BaseType
+        Loop
+    End Function
+
+    Public Function Run(ByVal Obj As Object, ByVal Name As String, ParamArray Args() As Object) As Object
+        Dim Types = Args.Select(Function(a) If(a Is Nothing, GetType(Object), a.GetType())).ToArray()
+        Dim M = Obj.GetType().GetMethods(Any).First(Function(mi) mi.Name = Name AndAlso mi.GetParameters().Length = Args.Length AndAlso
+                                                  mi.GetParameters().Select(Function(pi) pi.ParameterType).Zip(Types, Function(p, a) p.IsAssignableFrom(a) OrElse a Is GetType(Object)).All(Function(ok) ok))
+        Return M.Invoke(Obj, Args)
+    End Function
+
+    Public Function Find(Of T As Control)(ByVal Parent As Control, ByVal Name As String) As T
+        Return CType(Parent.Controls.Find(Name, True)(0), T)
+    End Function
+
+    ''' <summary>The text of a message box, or the title of any other window.</summary>
+    Public Function TextOf(ByVal F As Form) As String
+        Dim Fld = F.GetType().GetField("msgbox_text", Any)
+        Return If(Fld Is Nothing, F.Text, CStr(Fld.GetValue(F)))
+    End Function
+
+    ''' <summary>
+    ''' Runs Action; each modal window that opens meanwhile is handed to Answer, which closes it
+    ''' with the result it returns. Returns the texts of those windows in order.
+    ''' </summary>
+    Public Function Answering(ByVal Action As Action, ByVal Answer As Func(Of Form, DialogResult)) As List(Of String)
+        Dim Seen As New List(Of String)
+        Dim Handled As New HashSet(Of Form)
+        Using T As New Timer With {.Interval = 50}
+            AddHandler T.Tick, Sub()
+                                   For Each F In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If F.Modal AndAlso F.Visible AndAlso Handled.Add(F) Then
+                                           Seen.Add(TextOf(F))
+                                           F.DialogResult = Answer(F)
+                                       End If
+                                   Next
+                               End Sub
+            T.Start()
+            Action()
+        End Using
+        Return Seen
+    End Function
+
+End Module
