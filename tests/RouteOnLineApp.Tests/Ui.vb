@@ -24,7 +24,8 @@ Public Module Ui
     End Function
 
     Public Function Find(Of T As Control)(ByVal Parent As Control, ByVal Name As String) As T
-        Return CType(Parent.Controls.Find(Name, True)(0), T)
+        ' Find ignores case, and an IPBox holds fields named like the box itself.
+        Return Parent.Controls.Find(Name, True).OfType(Of T)().First(Function(c) c.Name = Name)
     End Function
 
     ''' <summary>The text of a message box, or the title of any other window.</summary>
@@ -40,18 +41,30 @@ Public Module Ui
     Public Function Answering(ByVal Action As Action, ByVal Answer As Func(Of Form, DialogResult)) As List(Of String)
         Dim Seen As New List(Of String)
         Dim Handled As New HashSet(Of Form)
+        Dim Failure As Exception = Nothing
         Using T As New Timer With {.Interval = 50}
             AddHandler T.Tick, Sub()
                                    For Each F In Application.OpenForms.Cast(Of Form)().ToList()
                                        If F.Modal AndAlso F.Visible AndAlso Handled.Add(F) Then
                                            Seen.Add(TextOf(F))
-                                           F.DialogResult = Answer(F)
+                                           ' Answered from the window's own loop, so that a window the answer
+                                           ' opens is answered in turn.
+                                           Dim Target = F
+                                           F.BeginInvoke(New Action(Sub()
+                                                                        Try
+                                                                            Target.DialogResult = Answer(Target)
+                                                                        Catch ex As Exception
+                                                                            Failure = ex
+                                                                            Target.DialogResult = DialogResult.Cancel
+                                                                        End Try
+                                                                    End Sub))
                                        End If
                                    Next
                                End Sub
             T.Start()
             Action()
         End Using
+        If Failure IsNot Nothing Then Throw New Exception("answering " & String.Join(" / ", Seen), Failure)
         Return Seen
     End Function
 
