@@ -72,7 +72,7 @@ public class VspServiceTests
         using (vsp)
         {
             var states = new HashSet<FdoConfig.EstadoDeMedicion>();
-            var cfg = new FdoConfig { Canal = 0, Variable = FdoConfig.TipoDeVariable.Aceleracion, FrecuenciaDeMuestreo = 6000f, CantidadDeMuestras = 6000 };
+            var cfg = new FdoConfig { Canal = 1, Variable = FdoConfig.TipoDeVariable.Aceleracion, FrecuenciaDeMuestreo = 6000f, CantidadDeMuestras = 6000 };
             vsp.OnPFdoStatusUpdated += () => states.Add(cfg.Estado);
             Assert.False(Run(vsp, new List<FdoConfig> { cfg }));
             Assert.Equal(FdoConfig.ResultadoDeMedicion.MedicionCompleta, cfg.Resultado);
@@ -98,14 +98,14 @@ public class VspServiceTests
                 new FdoConfig { Canal = c, Variable = v, FrecuenciaDeMuestreo = fs, CantidadDeMuestras = n };
             var cfg = new List<FdoConfig>
             {
-                cap(0, FdoConfig.TipoDeVariable.Aceleracion, 24000f, 2400),
-                cap(4, FdoConfig.TipoDeVariable.Aceleracion, 24000f, 1024),
-                cap(1, FdoConfig.TipoDeVariable.Aceleracion, 24000f, 1024),
+                cap(1, FdoConfig.TipoDeVariable.Aceleracion, 24000f, 2400),
+                cap(5, FdoConfig.TipoDeVariable.Aceleracion, 24000f, 1024),
                 cap(2, FdoConfig.TipoDeVariable.Aceleracion, 24000f, 1024),
-                cap(3, FdoConfig.TipoDeVariable.Otra, 24000f, 1024),
-                cap(3, FdoConfig.TipoDeVariable.Velocidad, 5000f, 1024),
-                cap(0, FdoConfig.TipoDeVariable.Aceleracion, 12000f, 1024),
-                cap(3, FdoConfig.TipoDeVariable.Velocidad, 24000f, 40000),
+                cap(3, FdoConfig.TipoDeVariable.Aceleracion, 24000f, 1024),
+                cap(4, FdoConfig.TipoDeVariable.Otra, 24000f, 1024),
+                cap(4, FdoConfig.TipoDeVariable.Velocidad, 5000f, 1024),
+                cap(1, FdoConfig.TipoDeVariable.Aceleracion, 12000f, 1024),
+                cap(4, FdoConfig.TipoDeVariable.Velocidad, 24000f, 40000),
             };
             Assert.False(Run(vsp, cfg));
             Assert.Equal(new[]
@@ -123,7 +123,7 @@ public class VspServiceTests
             Assert.Null(cfg[1].Muestras);
 
             // A signal past the range overflows.
-            var big = cap(0, FdoConfig.TipoDeVariable.Desplazamiento, 24000f, 2400);
+            var big = cap(1, FdoConfig.TipoDeVariable.Desplazamiento, 24000f, 2400);
             Assert.False(Run(vsp, new List<FdoConfig> { big }));
             Assert.Equal(FdoConfig.ResultadoDeMedicion.ErrorDeRango, big.Resultado);
         }
@@ -136,8 +136,8 @@ public class VspServiceTests
         var (dev, vsp) = Start("127.0.0.14", "2:100");
         using (vsp)
         {
-            var cfg = new FdoConfig { Canal = 0, Variable = FdoConfig.TipoDeVariable.Aceleracion, FrecuenciaDeMuestreo = 93.75f, CantidadDeMuestras = 4096 };
-            var second = new FdoConfig { Canal = 1, Variable = FdoConfig.TipoDeVariable.Aceleracion, FrecuenciaDeMuestreo = 24000f, CantidadDeMuestras = 100 };
+            var cfg = new FdoConfig { Canal = 1, Variable = FdoConfig.TipoDeVariable.Aceleracion, FrecuenciaDeMuestreo = 93.75f, CantidadDeMuestras = 4096 };
+            var second = new FdoConfig { Canal = 2, Variable = FdoConfig.TipoDeVariable.Aceleracion, FrecuenciaDeMuestreo = 24000f, CantidadDeMuestras = 100 };
             Assert.True(Run(vsp, new List<FdoConfig> { cfg }, () =>
             {
                 Thread.Sleep(300);
@@ -166,7 +166,7 @@ public class VspServiceTests
             Assert.NotEqual(VspService.CxStatus.Connected, vsp.ConnectionStatus);
 
             // A capture without a connection says so.
-            var cfg = new FdoConfig { Canal = 0, Variable = FdoConfig.TipoDeVariable.Aceleracion, FrecuenciaDeMuestreo = 24000f, CantidadDeMuestras = 100 };
+            var cfg = new FdoConfig { Canal = 1, Variable = FdoConfig.TipoDeVariable.Aceleracion, FrecuenciaDeMuestreo = 24000f, CantidadDeMuestras = 100 };
             Assert.False(Run(vsp, new List<FdoConfig> { cfg }));
             Assert.Equal(FdoConfig.ResultadoDeMedicion.ErrorDeInstrumentacion, cfg.Resultado);
         }

@@ -10,8 +10,8 @@ namespace Dalnolix.Melrerix.Service
     /// RWP_WRITE), the UInt32 address and the UInt16 byte count, little endian, and for a write the
     /// bytes themselves. The answer is one status byte (0 = done), followed for a read by the bytes.
     /// Addresses: ADDR_CHN_COUNT (UInt32 channel count), ADDR_FDO_K (StrVspFdoK), ADDR_VARIABLES
-    /// (StrVspVariables), ADDR_FDO_CFG (write: Int32 count, then Canal, Variable, Fs (float) and
-    /// Cantidad for each capture; starts it), ADDR_FDO_CMD (write Int32 0: abort), ADDR_FDO_STATUS
+    /// (StrVspVariables), ADDR_FDO_CFG (write: Int32 count, then channel index from 0, Variable, Fs
+    /// (float) and Cantidad for each capture; starts it), ADDR_FDO_CMD (write Int32 0: abort), ADDR_FDO_STATUS
     /// (read: Int32 state, 0 idle, 1 measuring, 2 done, 3 overflow; then Int32 samples measured for
     /// each capture) and ADDR_FDO_DATA + i * ADDR_FDO_DATA (capture i's samples, three bytes each
     /// from high to low).
@@ -312,8 +312,10 @@ namespace Dalnolix.Melrerix.Service
             bool[] used = new bool[8 * 4];
             int samples = 0;
 
+            // FdoConfig.Canal numbers the channels from 1, as the program's items do.
             foreach (var it in cfg)
             {
+                int chn = it.Canal - 1;
                 it.Init();
                 it.m_Estado = (int)Entities.FdoConfig.EstadoDeMedicion.Midiendo;
                 Entities.FdoConfig.ResultadoDeMedicion res = Entities.FdoConfig.ResultadoDeMedicion.Ok;
@@ -321,26 +323,26 @@ namespace Dalnolix.Melrerix.Service
                     res = Entities.FdoConfig.ResultadoDeMedicion.VspDesconectado;
                 else if (GetFrecuenciaDeMuestreo() != 24000.0f)
                     res = Entities.FdoConfig.ResultadoDeMedicion.VspFsAdError;
-                else if (it.Canal < 0 || it.Canal >= GetChnCount())
+                else if (chn < 0 || chn >= GetChnCount())
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgChnError;
-                else if (GetChnTipoDeSensor(it.Canal) == TipoDeSensor.None)
+                else if (GetChnTipoDeSensor(chn) == TipoDeSensor.None)
                     res = Entities.FdoConfig.ResultadoDeMedicion.VspChnDisable;
-                else if (GetChnTipoDeSensor(it.Canal) != TipoDeSensor.Acerenometro)
+                else if (GetChnTipoDeSensor(chn) != TipoDeSensor.Acerenometro)
                     res = Entities.FdoConfig.ResultadoDeMedicion.VspSnsError;
-                else if (!GetChnReady(it.Canal))
+                else if (!GetChnReady(chn))
                     res = Entities.FdoConfig.ResultadoDeMedicion.ChnNotready;
                 else if (it.Variable < Entities.FdoConfig.TipoDeVariable.Aceleracion || it.Variable > Entities.FdoConfig.TipoDeVariable.Envolvente)
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgVarError;
                 else if (!FsValida(it.FrecuenciaDeMuestreo))
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgFsError;
-                else if (used[it.Canal * 4 + (int)it.Variable] || runs.Count >= FDO_MAX_CAPTURES)
+                else if (used[chn * 4 + (int)it.Variable] || runs.Count >= FDO_MAX_CAPTURES)
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgChnNotAvalable;
                 else if (it.CantidadDeMuestras <= 0 || samples + it.CantidadDeMuestras > FDO_MAX_SAMPLES)
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgMemError;
 
                 if (res == Entities.FdoConfig.ResultadoDeMedicion.Ok)
                 {
-                    used[it.Canal * 4 + (int)it.Variable] = true;
+                    used[chn * 4 + (int)it.Variable] = true;
                     samples += it.CantidadDeMuestras;
                     runs.Add(it);
                 }
@@ -359,7 +361,7 @@ namespace Dalnolix.Melrerix.Service
             set[0] = runs.Count;
             for (int i = 0; i < runs.Count; i++)
             {
-                set[1 + i * 4] = runs[i].Canal;
+                set[1 + i * 4] = runs[i].Canal - 1;
                 set[2 + i * 4] = (int)runs[i].Variable;
                 *(float*)&set[3 + i * 4] = runs[i].FrecuenciaDeMuestreo;
                 set[4 + i * 4] = runs[i].CantidadDeMuestras;
@@ -457,7 +459,7 @@ namespace Dalnolix.Melrerix.Service
                         }
                     }
                     it.m_Muestras = muestras;
-                    it.m_KConv = m_VspK->KConv[it.Canal * 4 + (int)it.Variable];
+                    it.m_KConv = m_VspK->KConv[(it.Canal - 1) * 4 + (int)it.Variable];
                     it.m_FechaDeMedicion = fecha;
                     it.m_Resultado = (int)Entities.FdoConfig.ResultadoDeMedicion.Ok;
                     it.m_Estado = (int)Entities.FdoConfig.EstadoDeMedicion.Terminado;
