@@ -288,15 +288,28 @@ public static unsafe class Module1
         if (sock == null)
             return SOCKET_ERROR;
         var data = new byte[len];
-        try
+        int start = Environment.TickCount;
+        while (true)
         {
-            int n = sock.Receive(data);
-            Marshal.Copy(data, 0, (IntPtr)buf, n);
-            return n;
-        }
-        catch (Exception)
-        {
-            return SOCKET_ERROR;
+            try
+            {
+                int n = sock.Receive(data);
+                Marshal.Copy(data, 0, (IntPtr)buf, n);
+                return n;
+            }
+            catch (SocketException e)
+            {
+                // A signal to the thread (Mono's collector sends them) ends a receive that has a
+                // time-out early; only a receive that waited its time out fails.
+                int limit = sock.ReceiveTimeout;
+                bool early = e.SocketErrorCode == SocketError.WouldBlock || e.SocketErrorCode == SocketError.Interrupted || e.SocketErrorCode == SocketError.TimedOut;
+                if (!early || (limit > 0 && Environment.TickCount - start >= limit))
+                    return SOCKET_ERROR;
+            }
+            catch (Exception)
+            {
+                return SOCKET_ERROR;
+            }
         }
     }
 

@@ -104,20 +104,25 @@ public class VspServiceTests
                 cap(3, FdoConfig.TipoDeVariable.Aceleracion, 24000f, 1024),
                 cap(4, FdoConfig.TipoDeVariable.Otra, 24000f, 1024),
                 cap(4, FdoConfig.TipoDeVariable.Velocidad, 5000f, 1024),
-                cap(1, FdoConfig.TipoDeVariable.Aceleracion, 12000f, 1024),
-                cap(4, FdoConfig.TipoDeVariable.Velocidad, 24000f, 40000),
+                cap(4, FdoConfig.TipoDeVariable.Desplazamiento, 24000f, 40000),
+                cap(1, FdoConfig.TipoDeVariable.Envolvente, 24000f, 1024),
+                cap(4, FdoConfig.TipoDeVariable.Aceleracion, 24000f, 1024),
+                cap(4, FdoConfig.TipoDeVariable.Velocidad, 24000f, 1024),
+                cap(4, FdoConfig.TipoDeVariable.Envolvente, 24000f, 1024),
             };
             Assert.False(Run(vsp, cfg));
+            var ok = FdoConfig.ResultadoDeMedicion.MedicionCompleta;
             Assert.Equal(new[]
             {
-                FdoConfig.ResultadoDeMedicion.MedicionCompleta,
+                ok,
                 FdoConfig.ResultadoDeMedicion.ErrorDeCanalNoDefinido,
                 FdoConfig.ResultadoDeMedicion.ErrorDeCanalDeshabilitado,
                 FdoConfig.ResultadoDeMedicion.ErrorDeTipoDeSensor,
                 FdoConfig.ResultadoDeMedicion.ErrorDeDisponibilidadDeVariable,
                 FdoConfig.ResultadoDeMedicion.ErrorDeDisponibilidadDeFrecuencia,
-                FdoConfig.ResultadoDeMedicion.ErrorDeDisponibilidadDeCanal,
                 FdoConfig.ResultadoDeMedicion.ErrorDeMemoriaInsuficiente,
+                ok, ok, ok,
+                FdoConfig.ResultadoDeMedicion.ErrorDeDisponibilidadDeCanal,
             }, cfg.Select(c => c.Resultado).ToArray());
             Assert.All(cfg, c => Assert.Equal(FdoConfig.EstadoDeMedicion.Terminado, c.Estado));
             Assert.Null(cfg[1].Muestras);

@@ -35,12 +35,12 @@ Public Module Ui
     End Function
 
     ''' <summary>
-    ''' Runs Action; each modal window that opens meanwhile is handed to Answer, which closes it
+    ''' Runs Action; each modal window that opens meanwhile (not one open before) is handed to Answer, which closes it
     ''' with the result it returns. Returns the texts of those windows in order.
     ''' </summary>
     Public Function Answering(ByVal Action As Action, ByVal Answer As Func(Of Form, DialogResult)) As List(Of String)
         Dim Seen As New List(Of String)
-        Dim Handled As New HashSet(Of Form)
+        Dim Handled As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
         Dim Failure As Exception = Nothing
         Using T As New Timer With {.Interval = 50}
             AddHandler T.Tick, Sub()

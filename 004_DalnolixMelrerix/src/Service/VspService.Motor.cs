@@ -31,7 +31,7 @@ namespace Dalnolix.Melrerix.Service
         private const uint ADDR_FDO_DATA = 0x100000;
 
         private const int FDO_IDLE = 0, FDO_MEASURING = 1, FDO_DONE = 2, FDO_OVERFLOW = 3;
-        private const int FDO_MAX_CAPTURES = 8;
+        private const int FDO_MAX_CAPTURES = 4;
         private const int FDO_MAX_SAMPLES = 40 * 1024;
         private const int FDO_CHUNK_SAMPLES = 8192;
         private const int FDO_STATUS_PERIOD = 100;
@@ -309,7 +309,6 @@ namespace Dalnolix.Melrerix.Service
             Module1.ResetEvent(m_FdoReadyEvent);
             var cfg = m_PFdoCfg;
             var runs = new System.Collections.Generic.List<Entities.FdoConfig>();
-            bool[] used = new bool[8 * 4];
             int samples = 0;
 
             // FdoConfig.Canal numbers the channels from 1, as the program's items do.
@@ -335,14 +334,13 @@ namespace Dalnolix.Melrerix.Service
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgVarError;
                 else if (!FsValida(it.FrecuenciaDeMuestreo))
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgFsError;
-                else if (used[chn * 4 + (int)it.Variable] || runs.Count >= FDO_MAX_CAPTURES)
+                else if (runs.Count >= FDO_MAX_CAPTURES)
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgChnNotAvalable;
                 else if (it.CantidadDeMuestras <= 0 || samples + it.CantidadDeMuestras > FDO_MAX_SAMPLES)
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgMemError;
 
                 if (res == Entities.FdoConfig.ResultadoDeMedicion.Ok)
                 {
-                    used[chn * 4 + (int)it.Variable] = true;
                     samples += it.CantidadDeMuestras;
                     runs.Add(it);
                 }
