@@ -42,6 +42,8 @@ Public Class ProgramTests
     <Fact>
     Public Sub InstrumentSetUpChecksItsFieldsAndSavesTheSettings()
         Dim Settings = Global.Dalnolix.Route.OnLine.App.My.MySettings.Default
+        ' Another test may have left a loopback analyser here, which the IP box refuses on load.
+        Settings.Reset()
         Dim Messages = Answering(
             Sub()
                 Using Cfg As New FormVspConfig

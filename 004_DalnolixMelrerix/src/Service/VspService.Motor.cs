@@ -381,7 +381,6 @@ namespace Dalnolix.Melrerix.Service
             Module1.SetWaitableTimer(m_ReadTimer, &timeOut, 0, null, null, 0);
             Module1.SetWaitableTimer(m_FdoStatusTimer, &period, FDO_STATUS_PERIOD, null, null, 0);
 
-            bool cancel = false;
             try
             {
                 void** wait = stackalloc void*[4];
@@ -398,7 +397,7 @@ namespace Dalnolix.Melrerix.Service
                         int abort = 0;
                         RWPWrite(ADDR_FDO_CMD, sizeof(int), &abort);
                         VspFdoSetResultado((int)Entities.FdoConfig.ResultadoDeMedicion.MeasureCancel);
-                        return cancel = true;
+                        return true;
                     }
                     if (w == 2)
                     {
@@ -438,7 +437,7 @@ namespace Dalnolix.Melrerix.Service
                                 Module1.WaitForSingleObject(m_ThreadEndEvent, 0) == Module1.WAIT_OBJECT_0)
                             {
                                 VspFdoSetResultado((int)Entities.FdoConfig.ResultadoDeMedicion.MeasureCancel);
-                                return cancel = true;
+                                return true;
                             }
                             if (Module1.WaitForSingleObject(m_ReadTimer, 0) == Module1.WAIT_OBJECT_0)
                             {
