@@ -26,6 +26,8 @@ Public Class FormVspMedirTests
     End Function
 
     Private Shared Sub Configure(ByVal Ip As String)
+        ' As FormMain does on load.
+        Assert.True(Dalnolix.Melrerix.Service.VspService.Init())
         Dim Settings = Global.Dalnolix.Route.OnLine.App.My.MySettings.Default
         Settings.Vsp1Enable = True
         Settings.Vsp1Equipo = "VSP800"

@@ -103,8 +103,6 @@ namespace Dalnolix.Melrerix.Service
             m_IP = Ip;
             Module1.ResetEvent(m_ThreadEndEvent);
 
-            if (m_ThreadLock == null)
-                Init();
             Module1.EnterCriticalSection(m_ThreadLock);
             m_ThreadParameter = this;
             m_VspThreadHnd = Module1.CreateThread(null, 0, VspThreadStart, null, 0, null);
