@@ -10,9 +10,9 @@ namespace Dalnolix.Melrerix.Service
     /// RWP_WRITE), the UInt32 address and the UInt16 byte count, little endian, and for a write the
     /// bytes themselves. The answer is one status byte (0 = done), followed for a read by the bytes.
     /// Addresses: ADDR_CHN_COUNT (UInt32 channel count), ADDR_FDO_K (StrVspFdoK), ADDR_VARIABLES
-    /// (StrVspVariables), ADDR_FDO_CFG (write: Int32 count, then channel index from 0, Variable, Fs
-    /// (float) and Cantidad for each capture; starts it), ADDR_FDO_CMD (write Int32 0: abort), ADDR_FDO_STATUS
-    /// (read: Int32 state, 0 idle, 1 measuring, 2 done, 3 overflow; then Int32 samples measured for
+    /// (StrVspVariables), ADDR_FDO_CFG (write: Int32 count, then channel index from 0, Variable,
+    /// Fs (float) and Cantidad for each capture; starts it), ADDR_FDO_CMD (write Int32 0: abort),
+    /// ADDR_FDO_STATUS (read: Int32 state, 0 idle, 1 measuring, 2 done, 3 overflow; then Int32 samples measured for
     /// each capture) and ADDR_FDO_DATA + i * ADDR_FDO_DATA (capture i's samples, three bytes each
     /// from high to low).
     /// </summary>
@@ -274,12 +274,13 @@ namespace Dalnolix.Melrerix.Service
         /// </summary>
         unsafe private void VspThreadFdo()
         {
-            Module1.SetEvent(m_ThreadReadyEvent);
             void** wait = stackalloc void*[2];
             wait[0] = m_ThreadEndEvent;
             wait[1] = m_FdoInitEvent;
 
+            // Ready for PFdoStart before Connect returns.
             Module1.SetEvent(m_FdoReadyEvent);
+            Module1.SetEvent(m_ThreadReadyEvent);
             while (Module1.WaitForMultipleObjects(2, wait, 0, Module1.INFINITE) == 1)
             {
                 bool cancel = VspFdo();
