@@ -125,6 +125,30 @@ Public Class FormMainTests
     End Sub
 
     <Fact>
+    Public Sub ClosingAChangedRouteAsksToSave()
+        Dim FileName = Save(MakeFile(), "ruta.vcd")
+        Dim Cerrar = Sub() CType(Member(Main, "MI_Rts_Cerrar"), ToolStripItem).PerformClick()
+        Dim Changed = GetType(FormMain).GetField("m_VcdChanged", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Open(FileName)
+        Changed.SetValue(Main, True)
+        Dim Question = "¿Desea guardar los cambios del archivo ruta.vcd?"
+
+        Assert.Equal({Question}, Answering(Cerrar, Function(m) DialogResult.Cancel))
+        Assert.Equal(2, Lista.Items.Count)
+
+        ' Yes saves the VCD under its own name before closing.
+        CType(Member(Main, "m_VcdFile"), VcrFile).Puntos(1).Nombre = "Nuevo"
+        Assert.Equal({Question}, Answering(Cerrar, Function(m) DialogResult.Yes))
+        Assert.Equal(0, Lista.Items.Count)
+        Open(FileName)
+        Assert.Equal("Nuevo", Lista.Items(1).SubItems(2).Text)
+
+        Changed.SetValue(Main, True)
+        Assert.Equal({Question}, Answering(Sub() Main.Close(), Function(m) DialogResult.No))
+        Assert.False(Main.Visible)
+    End Sub
+
+    <Fact>
     Public Sub APointShowsItsStoredSpectrumAndWaveform()
         Open(Save(MakeFile(), "ruta.vcd"))
         Lista.Items(0).Selected = True
