@@ -314,8 +314,6 @@ namespace Dalnolix.Melrerix.Service
             foreach (var it in cfg)
             {
                 int chn = it.Canal - 1;
-                it.Init();
-                it.m_Estado = (int)Entities.FdoConfig.EstadoDeMedicion.Midiendo;
                 Entities.FdoConfig.ResultadoDeMedicion res = Entities.FdoConfig.ResultadoDeMedicion.Ok;
                 if (m_ConnectionStatus != CxStatus.Conectado)
                     res = Entities.FdoConfig.ResultadoDeMedicion.VspDesconectado;
