@@ -78,7 +78,7 @@ Public Class Dsp
             ' the same count GetCantMuestras gives.
             P = Math.Ceiling(M * (1 - OverLap))
             Dim K As Integer = P
-            For n = 1 To Promedios - 1
+            For Bloque As Integer = 1 To Promedios - 1
                 Dim S() As Double = CalcularEspectro(X, K, V, M, Lineas, N, Fw)
                 ' If any block runs past the end of X, the whole result is discarded, not just
                 ' that block.

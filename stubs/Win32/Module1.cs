@@ -112,7 +112,8 @@ public static unsafe class Module1
     public static void* CreateWaitableTimerW(void* lpTimerAttributes, int bManualReset, char* lpTimerName)
     {
         var t = new WaitableTimer { Event = new EventWaitHandle(false, bManualReset != 0 ? EventResetMode.ManualReset : EventResetMode.AutoReset) };
-        t.Timer = new Timer(_ => t.Event.Set());
+        // A tick already on its way when the handle is closed signals nothing.
+        t.Timer = new Timer(_ => { try { t.Event.Set(); } catch (ObjectDisposedException) { } });
         return ToHandle(t);
     }
 
@@ -288,11 +289,13 @@ public static unsafe class Module1
         if (sock == null)
             return SOCKET_ERROR;
         var data = new byte[len];
-        int start = Environment.TickCount;
+        int start = Environment.TickCount, limit = 0;
         while (true)
         {
             try
             {
+                // Read here: a socket closed meanwhile throws, and the receive fails below.
+                limit = sock.ReceiveTimeout;
                 int n = sock.Receive(data);
                 Marshal.Copy(data, 0, (IntPtr)buf, n);
                 return n;
@@ -301,7 +304,6 @@ public static unsafe class Module1
             {
                 // A signal to the thread (Mono's collector sends them) ends a receive that has a
                 // time-out early; only a receive that waited its time out fails.
-                int limit = sock.ReceiveTimeout;
                 bool early = e.SocketErrorCode == SocketError.WouldBlock || e.SocketErrorCode == SocketError.Interrupted || e.SocketErrorCode == SocketError.TimedOut;
                 if (!early || (limit > 0 && Environment.TickCount - start >= limit))
                     return SOCKET_ERROR;

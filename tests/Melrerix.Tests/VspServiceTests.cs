@@ -165,9 +165,13 @@ public class VspServiceTests
         using (vsp)
         {
             var lost = new ManualResetEventSlim();
+            var told = new ManualResetEventSlim();
             vsp.OnConnectionStatusChange += s => { if (s == VspService.CxStatus.Disconnected) lost.Set(); };
+            // The readers of the variables hear of the loss too, and see it in ConnectionStatus.
+            vsp.OnVariablesUpdated += () => { if (vsp.ConnectionStatus == VspService.CxStatus.Disconnected) told.Set(); };
             dev.Stop();
             Assert.True(lost.Wait(10000));
+            Assert.True(told.Wait(10000));
             Assert.NotEqual(VspService.CxStatus.Connected, vsp.ConnectionStatus);
 
             // A capture without a connection says so.

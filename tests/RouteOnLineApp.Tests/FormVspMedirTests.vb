@@ -10,8 +10,8 @@ Public Class FormVspMedirTests
     ''' <summary>
     ''' Five accelerometer points on one Melrerix configured as VSP800: point 1 has a spectrum
     ''' (400 lines to 1200 Hz) and a waveform (WaveformSamples at WaveformFrequency), point 2 a
-    ''' spectrum on a channel the stand-in has disabled, point 5 a spectrum on a channel the
-    ''' four-channel stand-in lacks.
+    ''' spectrum on a channel the stand-in has disabled, point 3 a spectrum of four averages
+    ''' (1 g at 100 Hz), point 5 a spectrum on a channel the four-channel stand-in lacks.
     ''' </summary>
     Private Shared Function MakeRoute(ByVal WaveformFrequency As Integer, ByVal WaveformSamples As Integer) As VcrFile
         Dim f As New VcrFile
@@ -20,7 +20,7 @@ Public Class FormVspMedirTests
         For i = 0 To 4
             f.Puntos.Add(New Punto With {.Nombre = "P" & (i + 1), .Numero = i + 1, .Maquina = 0, .Analisis = f.Analisis.Count})
             If i = 0 Then f.Analisis.Add(New AnalisisData(New Analisis With {.Tipo = Analisis.ETipoDeAnalisis.FormaDeOnda, .Punto = 0, .Frecuencia = WaveformFrequency, .Cantidad = WaveformSamples}))
-            If i = 0 OrElse i = 1 OrElse i = 4 Then f.Analisis.Add(New AnalisisData(New Analisis With {.Tipo = Analisis.ETipoDeAnalisis.Espectro, .Punto = i, .Frecuencia = 1200, .Cantidad = 400, .Promedios = 1}))
+            If i <> 3 Then f.Analisis.Add(New AnalisisData(New Analisis With {.Tipo = Analisis.ETipoDeAnalisis.Espectro, .Punto = i, .Frecuencia = 1200, .Cantidad = 400, .Promedios = If(i = 2, 4, 1)}))
         Next
         Return f
     End Function
@@ -50,7 +50,7 @@ Public Class FormVspMedirTests
     End Function
 
     ''' <summary>Opens FormVspMedir once the stand-in is connected and the first sensor ready, and hands it to Act.</summary>
-    Private Shared Function Measure(ByVal Ip As String, ByVal f As VcrFile, ByVal Act As Func(Of FormVspMedir, DialogResult)) As List(Of String)
+    Private Shared Function Measure(ByVal Ip As String, ByVal f As VcrFile, ByVal Act As Func(Of FormVspMedir, VspDevice, DialogResult)) As List(Of String)
         Configure(Ip)
         Dim Device As New VspDevice(IPAddress.Parse(Ip), 4, "2:100", "off")
         Device.Start()
@@ -62,7 +62,7 @@ Public Class FormVspMedirTests
                                      Dim Lv = Find(Of ListView)(Frm, "LV_Rutas")
                                      WaitFor(Function() CType(Member(Frm, "L_Vsp1Status"), ToolStripItem).Text = "CONECTADO" AndAlso
                                                         Member(Lv.Items(0), "SensorReady"), "conexión")
-                                     Return Act(Frm)
+                                     Return Act(Frm, Device)
                                  End Function)
             End Using
         Finally
@@ -75,7 +75,7 @@ Public Class FormVspMedirTests
         Dim f = MakeRoute(3000, 1024)
         Dim Tips As String() = Nothing, Progress As String() = Nothing, Live As String() = Nothing
         Dim Texts = Measure("127.0.0.21", f,
-            Function(Frm)
+            Function(Frm, Dev)
                 Dim Lv = Find(Of ListView)(Frm, "LV_Rutas")
                 Live = Lv.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Skip(2).Select(Function(s) s.Text).ToArray()
                 Tips = Lv.Items.Cast(Of ListViewItem).Select(Function(i) CStr(Member(i, "SensorToolTipText"))).ToArray()
@@ -92,7 +92,7 @@ Public Class FormVspMedirTests
         Assert.Equal("", Tips(0))
         Assert.StartsWith("Canal deshabilitado.", Tips(1))
         Assert.StartsWith("Canal no disponible.", Tips(4))
-        Assert.Equal({"MEDIDO", "NO MEDIDO (Canal deshabilitado)", "NO MEDIDO (Canal no permitido)"}, Progress)
+        Assert.Equal({"MEDIDO", "NO MEDIDO (Canal deshabilitado)", "MEDIDO", "NO MEDIDO (Canal no permitido)"}, Progress)
 
         ' The readings and captures are in the file.
         Assert.True(f.Puntos(0).MedicionRealizada)
@@ -108,6 +108,12 @@ Public Class FormVspMedirTests
         Dim Pico = Array.IndexOf(Lineas, Lineas.Max())
         Assert.Equal(100.0, Pico * Dsp.GetEspFmax(400, 3000.0F) / 399, 0)
         Assert.Equal(Math.Sqrt(2), Lineas.Max(), 1)
+        ' The averaged spectrum is stored too.
+        Dim Promediado = f.Analisis(3)
+        Assert.True(Promediado.Anl.MedicionRealizada)
+        Lineas = Dsp.VcrWord24ToSingle(Promediado.Anl.KC, Promediado.Datos)
+        Assert.Equal(100.0, Array.IndexOf(Lineas, Lineas.Max()) * Dsp.GetEspFmax(400, 3000.0F) / 399, 0)
+        Assert.Equal(Math.Sqrt(0.5), Lineas.Max(), 1)
     End Sub
 
     <Fact>
@@ -115,7 +121,7 @@ Public Class FormVspMedirTests
         Dim f = MakeRoute(93, 4096)
         Dim Progress As String() = Nothing
         Dim Texts = Measure("127.0.0.22", f,
-            Function(Frm)
+            Function(Frm, Dev)
                 Answering(Sub() Find(Of Button)(Frm, "B_Medir").PerformClick(),
                           Function(p)
                               If Not TypeOf p Is FormVspProgress Then Return DialogResult.Yes
@@ -130,10 +136,26 @@ Public Class FormVspMedirTests
     End Sub
 
     <Fact>
+    Public Sub ALostAnalyserLeavesItsRowsNotReady()
+        Dim Tips As String() = Nothing, Readings As String() = Nothing
+        Measure("127.0.0.24", MakeRoute(3000, 1024),
+            Function(Frm, Dev)
+                Dim Lv = Find(Of ListView)(Frm, "LV_Rutas")
+                Dev.Stop()
+                WaitFor(Function() Not Member(Lv.Items(0), "SensorReady"), "sensor no listo")
+                Tips = Lv.Items.Cast(Of ListViewItem).Select(Function(i) CStr(Member(i, "SensorToolTipText"))).ToArray()
+                Readings = Lv.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Skip(6).Select(Function(s) s.Text).ToArray()
+                Return DialogResult.Cancel
+            End Function)
+        Assert.All(Tips, Sub(t) Assert.Equal("Melrerix desconectado.", t))
+        Assert.Equal({"----", "----", "----"}, Readings)
+    End Sub
+
+    <Fact>
     Public Sub PrintsTheConnectionList()
         Dim Dark = 0, Pages = 0
         Measure("127.0.0.23", MakeRoute(3000, 1024),
-            Function(Frm)
+            Function(Frm, Dev)
                 ' The program's PrintPage handler draws into a preview instead of the printer.
                 Dim Doc As New PrintDocument With {.PrintController = New PreviewPrintController}
                 GetType(FormVspMedir).GetProperty("PrintDocument", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(Frm, Doc)

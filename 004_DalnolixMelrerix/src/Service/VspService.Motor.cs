@@ -61,6 +61,15 @@ namespace Dalnolix.Melrerix.Service
             m_PFdoCfg = new System.Collections.Generic.List<Entities.FdoConfig>();
         }
 
+        // The service itself and each running thread; FreeResources runs when none is left.
+        private int m_Users = 1;
+
+        private void ThreadEnded()
+        {
+            if (System.Threading.Interlocked.Decrement(ref m_Users) == 0)
+                FreeResources();
+        }
+
         unsafe private static _RTL_CRITICAL_SECTION* NewCriticalSection()
         {
             var cs = (_RTL_CRITICAL_SECTION*)Module1.@new((ulong)sizeof(_RTL_CRITICAL_SECTION));
@@ -104,6 +113,7 @@ namespace Dalnolix.Melrerix.Service
             Module1.ResetEvent(m_ThreadEndEvent);
 
             Module1.EnterCriticalSection(m_ThreadLock);
+            System.Threading.Interlocked.Add(ref m_Users, 2);
             m_ThreadParameter = this;
             m_VspThreadHnd = Module1.CreateThread(null, 0, VspThreadStart, null, 0, null);
             Module1.WaitForSingleObject(m_ThreadReadyEvent, Module1.INFINITE);
@@ -118,13 +128,17 @@ namespace Dalnolix.Melrerix.Service
 
         unsafe private static uint VspThreadStart(void* lpParameter)
         {
-            m_ThreadParameter.VspThreadMotor();
+            VspService vsp = m_ThreadParameter;
+            vsp.VspThreadMotor();
+            vsp.ThreadEnded();
             return 0;
         }
 
         unsafe private static uint FdoThreadStart(void* lpParameter)
         {
-            m_ThreadParameter.VspThreadFdo();
+            VspService vsp = m_ThreadParameter;
+            vsp.VspThreadFdo();
+            vsp.ThreadEnded();
             return 0;
         }
 
@@ -133,6 +147,9 @@ namespace Dalnolix.Melrerix.Service
             m_ConnectionStatus = status;
             if (OnConnectionStatusChange != null)
                 OnConnectionStatusChange(status);
+            // A lost or refused connection is news for the readers of the variables too.
+            if (status == CxStatus.Desconectado && OnVariablesUpdated != null)
+                OnVariablesUpdated();
         }
 
         unsafe private void CloseSocket()

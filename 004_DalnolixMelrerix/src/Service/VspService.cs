@@ -98,13 +98,14 @@ namespace Dalnolix.Melrerix.Service
         {
             // Disconnect still uses the critical sections, so it must run before they are deleted.
             Disconnect();
-            // The threads still use what is freed below, so they are waited for first.
-            if (m_VspThreadHnd != null)
-            {
-                Module1.WaitForSingleObject(m_VspThreadHnd, Module1.INFINITE);
-                Module1.WaitForSingleObject(m_FdoThreadHnd, Module1.INFINITE);
-            }
+            // A thread still running uses what is freed below, and may be raising an event that
+            // waits for this caller's thread: the last of them to end frees it.
+            if (System.Threading.Interlocked.Decrement(ref m_Users) == 0)
+                FreeResources();
+        }
 
+        unsafe private void FreeResources()
+        {
             Module1.DeleteCriticalSection(m_RwpLock);
             Module1.DeleteCriticalSection(m_SckLock);
             Module1.DeleteCriticalSection(m_VspLock);
