@@ -392,15 +392,17 @@ Public Class FormFdo
 
   Private Sub SetEscalaX()
     Dim Form As New FormEscalaMaxMin(DFdo.UnidadX)
-    ' The dialog limits the X range to the whole signal, starting at zero.
-    Form.Maximum = DFdo.Intervalo
+    ' The dialog limits the X range to the whole signal, starting at zero. The axis is held in
+    ' seconds and the dialog works in UnidadX, so values are multiplied by KUnidadX going in and
+    ' divided by it coming back.
+    Form.Maximum = DFdo.KUnidadX * DFdo.Intervalo
     Form.Minimum = 0
-    Form.EscMaximo = DFdo.EjeXMax
-    Form.EscMinimo = DFdo.EjeXMin
+    Form.EscMaximo = DFdo.KUnidadX * DFdo.EjeXMax
+    Form.EscMinimo = DFdo.KUnidadX * DFdo.EjeXMin
     If Form.ShowDialog = Windows.Forms.DialogResult.OK Then
       DFdo.BeginUpdate()
-      DFdo.EjeXMax = Form.EscMaximo
-      DFdo.EjeXMin = Form.EscMinimo
+      DFdo.EjeXMax = Form.EscMaximo / DFdo.KUnidadX
+      DFdo.EjeXMin = Form.EscMinimo / DFdo.KUnidadX
       DFdo.EndUpdate()
       DFdo.Refresh()
 

@@ -341,6 +341,8 @@ Public Class FormMain
 
         TB_Archivo.Text = IO.Path.GetFileName(m_VcdFileName)
         TB_Archivo.ToolTipText = IO.Path.GetFullPath(m_VcdFileName)
+        ' The header's boxes are laid out from their texts, so they are sized once these are set.
+        P_Rutas_SizeChanged(P_Rutas, EventArgs.Empty)
     End Sub
     Private Sub RutasLoadItems()
         Dim Rta As Ruta, Maq As Maquina, Pnt As Punto
@@ -504,6 +506,9 @@ Public Class FormMain
 
         Bp = New SolidBrush(SystemColors.ControlText)
 
+        ' Clipping to the cell keeps long text and icons from spilling into the next column.
+        e.Graphics.Clip = New Region(e.Bounds)
+
         ' The selected row takes precedence. Otherwise odd rows get the Control colour, giving
         ' alternating stripes.
         If LV_Rutas.SelectedItems.Contains(e.Item) Then
@@ -516,9 +521,6 @@ Public Class FormMain
             e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), e.Bounds)
             Bp = New SolidBrush(SystemColors.WindowText)
         End If
-
-        ' Clipping to the cell keeps long text and icons from spilling into the next column.
-        e.Graphics.Clip = New Region(e.Bounds)
 
         ' The machine column always shows the Maquina icon. The point column uses the ImageIndex
         ' set by PuntoItem.

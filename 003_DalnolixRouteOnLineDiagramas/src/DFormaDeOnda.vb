@@ -2525,7 +2525,7 @@ Public Class DFormaDeOnda
         'Dibujar Titulo:
         If Not T.Titulo Is Nothing Then
             SF.LineAlignment = StringAlignment.Near
-            g.DrawString(T.Titulo, Preferencias.Fuente, SB, rC.Left + rC.Width / 2, rC.Top, SF)
+            g.DrawString(T.Titulo, Preferencias.Fuente, SB, rC.Left + rC.Width / 2, RecRef.Top, SF)
         End If
 
         If Not Exportar Then T.SetRec(RecRef.X, RecRef.Y, RecRef.Width, RecRef.Height)

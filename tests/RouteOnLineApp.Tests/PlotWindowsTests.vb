@@ -98,7 +98,9 @@ Public Class PlotWindowsTests
             Assert.True(D.EjeYMax < Fitted)
             Assert.Equal({"Escala"}, Scale(Frm, "TSMI_EscY_Cambiar", Box("NB_Escala", 10D)))
             Assert.Equal(10.0F, D.EjeYMax)
-            Scale(Frm, "TSMI_EscX_Cambiar", Box("NB_EscMax", 0.5D), Box("NB_EscMin", 0.1D))
+            ' The time axis reads in ms, and so does its dialog.
+            Assert.Equal("ms", D.UnidadX)
+            Scale(Frm, "TSMI_EscX_Cambiar", Box("NB_EscMax", 500D), Box("NB_EscMin", 100D))
             Assert.Equal({0.1F, 0.5F}, {D.EjeXMin, D.EjeXMax})
         End Using
     End Sub
