@@ -64,7 +64,8 @@ namespace Dalnolix.Melrerix.Service
         // The service itself and each running thread; FreeResources runs when none is left.
         private int m_Users = 1;
 
-        private void ThreadEnded()
+        /// <summary>The service (on Dispose) or a thread (on its end) lets go of what they share.</summary>
+        private void ReleaseUser()
         {
             if (System.Threading.Interlocked.Decrement(ref m_Users) == 0)
                 FreeResources();
@@ -130,7 +131,7 @@ namespace Dalnolix.Melrerix.Service
         {
             VspService vsp = m_ThreadParameter;
             vsp.VspThreadMotor();
-            vsp.ThreadEnded();
+            vsp.ReleaseUser();
             return 0;
         }
 
@@ -138,7 +139,7 @@ namespace Dalnolix.Melrerix.Service
         {
             VspService vsp = m_ThreadParameter;
             vsp.VspThreadFdo();
-            vsp.ThreadEnded();
+            vsp.ReleaseUser();
             return 0;
         }
 

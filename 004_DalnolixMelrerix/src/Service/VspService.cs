@@ -100,8 +100,7 @@ namespace Dalnolix.Melrerix.Service
             Disconnect();
             // A thread still running uses what is freed below, and may be raising an event that
             // waits for this caller's thread: the last of them to end frees it.
-            if (System.Threading.Interlocked.Decrement(ref m_Users) == 0)
-                FreeResources();
+            ReleaseUser();
         }
 
         unsafe private void FreeResources()
