@@ -1337,7 +1337,7 @@ Partial Public Class FormVspMedir
         If Anl.Tipo = Analisis.ETipoDeAnalisis.FFT Then
             Dim Fs As Single = AnlEspGetFs(Anl.Frecuencia)
             Dim Promedios As Integer = Math.Min(Anl.Promedios, Dsp.GetMaxPromedios(40960, Anl.Cantidad, 0.75F, 0.21875F))
-            Dim CantMuestras As Integer = Dsp.GetCantMuestras(Anl.Cantidad, Anl.Promedios, 0.75F, 0.21875F)
+            Dim CantMuestras As Integer = Dsp.GetCantMuestras(Anl.Cantidad, Promedios, 0.75F, 0.21875F)
             Dim Var As FdoConfig.TipoDeVariable = AnlGetVar(Anl.Variable)
             If Fs <= 0.0F Then
                 GetAnlPFdo = Nothing

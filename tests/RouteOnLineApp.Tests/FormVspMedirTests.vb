@@ -10,8 +10,9 @@ Public Class FormVspMedirTests
     ''' <summary>
     ''' Five accelerometer points on one Melrerix configured as VSP800: point 1 has a spectrum
     ''' (400 lines to 1200 Hz) and a waveform (WaveformSamples at WaveformFrequency), point 2 a
-    ''' spectrum on a channel the stand-in has disabled, point 3 a spectrum of four averages
-    ''' (1 g at 100 Hz), point 5 a spectrum on a channel the four-channel stand-in lacks.
+    ''' spectrum on a channel the stand-in has disabled, point 3 a spectrum to 10000 Hz asking 300
+    ''' averages, more than one capture holds (1 g at 100 Hz), point 5 a spectrum on a channel the
+    ''' four-channel stand-in lacks.
     ''' </summary>
     Private Shared Function MakeRoute(ByVal WaveformFrequency As Integer, ByVal WaveformSamples As Integer) As VcrFile
         Dim f As New VcrFile
@@ -20,7 +21,7 @@ Public Class FormVspMedirTests
         For i = 0 To 4
             f.Puntos.Add(New Punto With {.Nombre = "P" & (i + 1), .Numero = i + 1, .Maquina = 0, .Analisis = f.Analisis.Count})
             If i = 0 Then f.Analisis.Add(New AnalisisData(New Analisis With {.Tipo = Analisis.ETipoDeAnalisis.FormaDeOnda, .Punto = 0, .Frecuencia = WaveformFrequency, .Cantidad = WaveformSamples}))
-            If i <> 3 Then f.Analisis.Add(New AnalisisData(New Analisis With {.Tipo = Analisis.ETipoDeAnalisis.Espectro, .Punto = i, .Frecuencia = 1200, .Cantidad = 400, .Promedios = If(i = 2, 4, 1)}))
+            If i <> 3 Then f.Analisis.Add(New AnalisisData(New Analisis With {.Tipo = Analisis.ETipoDeAnalisis.Espectro, .Punto = i, .Frecuencia = If(i = 2, 10000, 1200), .Cantidad = 400, .Promedios = If(i = 2, 300, 1)}))
         Next
         Return f
     End Function
@@ -92,7 +93,8 @@ Public Class FormVspMedirTests
         Assert.Equal("", Tips(0))
         Assert.StartsWith("Canal deshabilitado.", Tips(1))
         Assert.StartsWith("Canal no disponible.", Tips(4))
-        Assert.Equal({"MEDIDO", "NO MEDIDO (Canal deshabilitado)", "MEDIDO", "NO MEDIDO (Canal no permitido)"}, Progress)
+        ' Point 3's full-size capture takes a step of its own, the last.
+        Assert.Equal({"MEDIDO", "NO MEDIDO (Canal deshabilitado)", "NO MEDIDO (Canal no permitido)", "MEDIDO"}, Progress)
 
         ' The readings and captures are in the file.
         Assert.True(f.Puntos(0).MedicionRealizada)
@@ -108,11 +110,12 @@ Public Class FormVspMedirTests
         Dim Pico = Array.IndexOf(Lineas, Lineas.Max())
         Assert.Equal(100.0, Pico * Dsp.GetEspFmax(400, 3000.0F) / 399, 0)
         Assert.Equal(Math.Sqrt(2), Lineas.Max(), 1)
-        ' The averaged spectrum is stored too.
+        ' The averaged spectrum is stored too, its averages capped to one capture; 100 Hz falls
+        ' within its fifth line.
         Dim Promediado = f.Analisis(3)
         Assert.True(Promediado.Anl.MedicionRealizada)
         Lineas = Dsp.VcrWord24ToSingle(Promediado.Anl.KC, Promediado.Datos)
-        Assert.Equal(100.0, Array.IndexOf(Lineas, Lineas.Max()) * Dsp.GetEspFmax(400, 3000.0F) / 399, 0)
+        Assert.Equal(4, Array.IndexOf(Lineas, Lineas.Max()))
         Assert.Equal(Math.Sqrt(0.5), Lineas.Max(), 1)
     End Sub
 
