@@ -139,7 +139,7 @@ Public Class Dsp
         M = Math.Ceiling(N * (1 - ZeroPadding))
         If M > MaxCantMuestras Then Return 0
 
-        Return 1 + (MaxCantMuestras - M) \ ((1 - OverLap) * M)
+        Return 1 + (MaxCantMuestras - M) \ Math.Ceiling(M * (1 - OverLap))
     End Function
     Public Shared Function GetEspFmax(ByVal Lineas As Integer, ByVal Fs As Single) As Single
         Dim M, N As Integer
@@ -339,7 +339,9 @@ Public Class Dsp
         ' The scale maps the largest magnitude to 8388607, the top of the signed 24-bit range.
         ' Example: values peaking at 2.5 give Kc = 2.5 / 8388607, and 2.5 encodes as &H7FFFFF. Max
         ' and Min throw on an empty array.
+        ' An all-zero signal keeps a scale of 1, so every word is 0.
         kdd = Math.Max(Math.Abs(Values.Max), Math.Abs(Values.Min)) / 8388607.0#
+        If kdd = 0 Then kdd = 1
         Dim values24(Values.Length - 1) As Word24
         For i As Integer = 0 To Values.Length - 1
             values24(i) = VcrDoubleToWord24(Values(i), kdd)
@@ -377,6 +379,7 @@ Public Class Dsp
 
         Dim kdd As Single
         kdd = Math.Max(Math.Abs(Values.Max), Math.Abs(Values.Min)) / 8388607.0F
+        If kdd = 0 Then kdd = 1
         Dim values24(Values.Length - 1) As Word24
         For i As Integer = 0 To Values.Length - 1
             values24(i) = VcrSingleToWord24(Values(i), kdd)
@@ -420,6 +423,7 @@ Public Class Dsp
 
         Dim kdd As Single
         kdd = Math.Max(Math.Abs(Values.Max), Math.Abs(Values.Min)) / 8388607.0#
+        If kdd = 0 Then kdd = 1
         Dim values24(Values.Length - 1) As FdoConfig.Word24
         For i As Integer = 0 To Values.Length - 1
             values24(i) = VspDoubleToWord24(Values(i), kdd)
@@ -456,6 +460,7 @@ Public Class Dsp
 
         Dim kdd As Single
         kdd = Math.Max(Math.Abs(Values.Max), Math.Abs(Values.Min)) / 8388607.0F
+        If kdd = 0 Then kdd = 1
         Dim values24(Values.Length - 1) As FdoConfig.Word24
         For i As Integer = 0 To Values.Length - 1
             values24(i) = VspSingleToWord24(Values(i), kdd)

@@ -749,7 +749,7 @@ Public Class FormMain
         'Abrir el Archivo
         '
         Try
-            FStr = New System.IO.FileStream(FileName, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+            FStr = New System.IO.FileStream(FileName, IO.FileMode.Create, IO.FileAccess.Write)
         Catch ex As System.Exception
             MsgBox(String.Format("No se pudo guardar el archivo {0}.", IO.Path.GetFileName(FileName)), MsgBoxStyle.Critical, AppService.Name)
             Return

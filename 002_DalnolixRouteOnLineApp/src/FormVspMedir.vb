@@ -138,7 +138,7 @@ Partial Public Class FormVspMedir
                         ' arguments as in GetAnlPFdo. Keep both places in step or the spectrum
                         ' will ask for more data than was captured.
                         Dim Promedios As Integer = Math.Min(AnlData.Anl.Promedios, Dsp.GetMaxPromedios(40960, AnlData.Anl.Cantidad, 0.75F, 0.21875F))
-                        Dim CantMuestras As Integer = Dsp.GetCantMuestras(AnlData.Anl.Cantidad, AnlData.Anl.Promedios, 0.75F, 0.21875F)
+                        Dim CantMuestras As Integer = Dsp.GetCantMuestras(AnlData.Anl.Cantidad, Promedios, 0.75F, 0.21875F)
                         Dim Espc() As Double = Dsp.GetEspectro(Dsp.VspWord24ToDouble(Pfo.KConv, Pfo.Muestras), AnlData.Anl.Cantidad, Pfo.FrecuenciaDeMuestreo, KC, Fres, Dsp.EVentana.Hanning, Promedios, 0.75F, 0.21875F)
                         ' When no spectrum can be computed, the analysis keeps its previous data
                         ' and date.

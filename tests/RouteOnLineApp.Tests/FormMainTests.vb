@@ -127,6 +127,9 @@ Public Class FormMainTests
     <Fact>
     Public Sub ClosingAChangedRouteAsksToSave()
         Dim FileName = Save(MakeFile(), "ruta.vcd")
+        ' Bytes past the route, which the save must not leave behind.
+        Dim Length = New FileInfo(FileName).Length
+        File.AppendAllText(FileName, "resto")
         Dim Cerrar = Sub() CType(Member(Main, "MI_Rts_Cerrar"), ToolStripItem).PerformClick()
         Dim Changed = GetType(FormMain).GetField("m_VcdChanged", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
         Open(FileName)
@@ -140,6 +143,7 @@ Public Class FormMainTests
         CType(Member(Main, "m_VcdFile"), VcrFile).Puntos(1).Nombre = "Nuevo"
         Assert.Equal({Question}, Answering(Cerrar, Function(m) DialogResult.Yes))
         Assert.Equal(0, Lista.Items.Count)
+        Assert.Equal(Length, New FileInfo(FileName).Length)
         Open(FileName)
         Assert.Equal("Nuevo", Lista.Items(1).SubItems(2).Text)
 

@@ -11,8 +11,8 @@ Public Class FormVspMedirTests
     ''' Five accelerometer points on one Melrerix configured as VSP800: point 1 has a spectrum
     ''' (400 lines to 1200 Hz) and a waveform (WaveformSamples at WaveformFrequency), point 2 a
     ''' spectrum on a channel the stand-in has disabled, point 3 a spectrum to 10000 Hz asking 300
-    ''' averages, more than one capture holds (1 g at 100 Hz), point 5 a spectrum on a channel the
-    ''' four-channel stand-in lacks.
+    ''' averages, more than one capture holds (1 g at 100 Hz), point 4 a spectrum of a silent
+    ''' channel, point 5 a spectrum on a channel the four-channel stand-in lacks.
     ''' </summary>
     Private Shared Function MakeRoute(ByVal WaveformFrequency As Integer, ByVal WaveformSamples As Integer) As VcrFile
         Dim f As New VcrFile
@@ -21,7 +21,7 @@ Public Class FormVspMedirTests
         For i = 0 To 4
             f.Puntos.Add(New Punto With {.Nombre = "P" & (i + 1), .Numero = i + 1, .Maquina = 0, .Analisis = f.Analisis.Count})
             If i = 0 Then f.Analisis.Add(New AnalisisData(New Analisis With {.Tipo = Analisis.ETipoDeAnalisis.FormaDeOnda, .Punto = 0, .Frecuencia = WaveformFrequency, .Cantidad = WaveformSamples}))
-            If i <> 3 Then f.Analisis.Add(New AnalisisData(New Analisis With {.Tipo = Analisis.ETipoDeAnalisis.Espectro, .Punto = i, .Frecuencia = If(i = 2, 10000, 1200), .Cantidad = 400, .Promedios = If(i = 2, 300, 1)}))
+            f.Analisis.Add(New AnalisisData(New Analisis With {.Tipo = Analisis.ETipoDeAnalisis.Espectro, .Punto = i, .Frecuencia = If(i = 2, 10000, 1200), .Cantidad = 400, .Promedios = If(i = 2, 300, 1)}))
         Next
         Return f
     End Function
@@ -53,7 +53,7 @@ Public Class FormVspMedirTests
     ''' <summary>Opens FormVspMedir once the stand-in is connected and the first sensor ready, and hands it to Act.</summary>
     Private Shared Function Measure(ByVal Ip As String, ByVal f As VcrFile, ByVal Act As Func(Of FormVspMedir, VspDevice, DialogResult)) As List(Of String)
         Configure(Ip)
-        Dim Device As New VspDevice(IPAddress.Parse(Ip), 4, "2:100", "off")
+        Dim Device As New VspDevice(IPAddress.Parse(Ip), 4, "2:100", "off", "1:100", "0:100")
         Device.Start()
         Try
             Using Frm As New FormVspMedir(f, 0, "ruta.vcd")
@@ -94,7 +94,7 @@ Public Class FormVspMedirTests
         Assert.StartsWith("Canal deshabilitado.", Tips(1))
         Assert.StartsWith("Canal no disponible.", Tips(4))
         ' Point 3's full-size capture takes a step of its own, the last.
-        Assert.Equal({"MEDIDO", "NO MEDIDO (Canal deshabilitado)", "NO MEDIDO (Canal no permitido)", "MEDIDO"}, Progress)
+        Assert.Equal({"MEDIDO", "NO MEDIDO (Canal deshabilitado)", "MEDIDO", "NO MEDIDO (Canal no permitido)", "MEDIDO"}, Progress)
 
         ' The readings and captures are in the file.
         Assert.True(f.Puntos(0).MedicionRealizada)
@@ -117,6 +117,10 @@ Public Class FormVspMedirTests
         Lineas = Dsp.VcrWord24ToSingle(Promediado.Anl.KC, Promediado.Datos)
         Assert.Equal(4, Array.IndexOf(Lineas, Lineas.Max()))
         Assert.Equal(Math.Sqrt(0.5), Lineas.Max(), 1)
+        ' The silent channel's spectrum is stored as zeros.
+        Dim Silencio = f.Analisis(4)
+        Assert.True(Silencio.Anl.MedicionRealizada)
+        Assert.All(Dsp.VcrWord24ToSingle(Silencio.Anl.KC, Silencio.Datos), Sub(x) Assert.Equal(0.0F, x))
     End Sub
 
     <Fact>
