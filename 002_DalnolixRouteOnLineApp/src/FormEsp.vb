@@ -858,6 +858,7 @@ Public Class FormEsp
             End If
 
         End If
+        Form.Dispose()
 
     End Sub
 
@@ -873,25 +874,27 @@ Public Class FormEsp
         If DEsp.EscalaAmp = DEspectro.EscAmp.Lineal Then
 
             ' Editar la escala manual mente
-            Dim Form As New FormEscala(DEsp.UnidadY) With {.Escala = DEsp.EjeYMax}
+            Using Form As New FormEscala(DEsp.UnidadY) With {.Escala = DEsp.EjeYMax}
 
-            ' Mostrar el control Form
-            If Not Form.ShowDialog = DialogResult.OK Then Exit Sub
+                ' Mostrar el control Form
+                If Not Form.ShowDialog = DialogResult.OK Then Exit Sub
 
-            ' Aceptar los cambios
-            DEsp.EjeYMax = Form.Escala
+                ' Aceptar los cambios
+                DEsp.EjeYMax = Form.Escala
+            End Using
 
         Else
 
             ' Editar la escala Manualmente
-            Dim Form As New FormEscalaDb(DEsp.UnidadY) With {.EscMaximo = DEsp.EjeYLogMax, .EscMinimo = DEsp.EjeYLogMin}
+            Using Form As New FormEscalaDb(DEsp.UnidadY) With {.EscMaximo = DEsp.EjeYLogMax, .EscMinimo = DEsp.EjeYLogMin}
 
-            ' Mostrar el control Form
-            If Not Form.ShowDialog = DialogResult.OK Then Exit Sub
+                ' Mostrar el control Form
+                If Not Form.ShowDialog = DialogResult.OK Then Exit Sub
 
-            ' Aceptar los cambios
-            DEsp.EjeYLogMax = Form.EscMaximo
-            DEsp.EjeYLogMin = Form.EscMinimo
+                ' Aceptar los cambios
+                DEsp.EjeYLogMax = Form.EscMaximo
+                DEsp.EjeYLogMin = Form.EscMinimo
+            End Using
 
         End If
 

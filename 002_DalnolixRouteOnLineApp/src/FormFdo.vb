@@ -407,6 +407,7 @@ Public Class FormFdo
       DFdo.Refresh()
 
     End If
+    Form.Dispose()
 
   End Sub
 
@@ -417,6 +418,7 @@ Public Class FormFdo
       DFdo.EjeYMax = Form.Escala
 
     End If
+    Form.Dispose()
 
   End Sub
 

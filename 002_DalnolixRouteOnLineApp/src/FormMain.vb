@@ -504,22 +504,22 @@ Public Class FormMain
         Dim Im As Image = Nothing
 
 
-        Bp = New SolidBrush(SystemColors.ControlText)
+        Bp = SystemBrushes.ControlText
 
         ' Clipping to the cell keeps long text and icons from spilling into the next column.
-        e.Graphics.Clip = New Region(e.Bounds)
+        e.Graphics.SetClip(e.Bounds)
 
         ' The selected row takes precedence. Otherwise odd rows get the Control colour, giving
         ' alternating stripes.
         If LV_Rutas.SelectedItems.Contains(e.Item) Then
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.ActiveCaption), e.Bounds)
-            Bp = New SolidBrush(SystemColors.ActiveCaptionText)
+            e.Graphics.FillRectangle(SystemBrushes.ActiveCaption, e.Bounds)
+            Bp = SystemBrushes.ActiveCaptionText
         ElseIf e.ItemIndex And 1 Then
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Control), e.Bounds)
-            Bp = New SolidBrush(SystemColors.ControlText)
+            e.Graphics.FillRectangle(SystemBrushes.Control, e.Bounds)
+            Bp = SystemBrushes.ControlText
         Else
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), e.Bounds)
-            Bp = New SolidBrush(SystemColors.WindowText)
+            e.Graphics.FillRectangle(SystemBrushes.Window, e.Bounds)
+            Bp = SystemBrushes.WindowText
         End If
 
         ' The machine column always shows the Maquina icon. The point column uses the ImageIndex
@@ -567,6 +567,7 @@ Public Class FormMain
         Else
             e.Graphics.DrawString(CH.Text, e.Font, Bp, e.Bounds, m_ItemSFC)
         End If
+        Bp.Dispose()
     End Sub
 
     Private Sub RutasAbrir()
@@ -873,6 +874,7 @@ Public Class FormMain
 
         Frm = New FormPunto(Rta, Maq, Pnt, Man)
         Frm.ShowDialog()
+        Frm.Dispose()
     End Sub
     Private Sub RutasMedir()
         If m_VcdFile Is Nothing Then Return

@@ -61,10 +61,10 @@ Public Class FormRuta
         ' Highlight only list rows; the closed box's edit area is drawn with Selected plus
         ' ComboBoxEdit and keeps the window colours.
         If (e.State And (DrawItemState.Selected Or DrawItemState.ComboBoxEdit)) = DrawItemState.Selected Then
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.ActiveCaption), e.Bounds)
+            e.Graphics.FillRectangle(SystemBrushes.ActiveCaption, e.Bounds)
             fcolor = SystemColors.ActiveCaptionText
         Else
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), e.Bounds)
+            e.Graphics.FillRectangle(SystemBrushes.Window, e.Bounds)
             fcolor = SystemColors.WindowText
         End If
 
@@ -79,7 +79,7 @@ Public Class FormRuta
 
         ' Index is -1 when nothing is selected, so the icon is still drawn but no text.
         If e.Index >= 0 Then
-            e.Graphics.DrawString(CB_Rutas.Items(e.Index).Nombre, e.Font, New SolidBrush(fcolor), rf, ItemSFL)
+            e.Graphics.DrawString(CB_Rutas.Items(e.Index).Nombre, e.Font, SystemBrushes.FromSystemColor(fcolor), rf, ItemSFL)
         End If
         e.DrawFocusRectangle()
     End Sub

@@ -1076,6 +1076,7 @@ Partial Public Class FormVspMedir
             ' Showing an empty text hides the previous balloon before it is dropped.
             If Not (m_SensorToolTip Is Nothing) Then
                 m_SensorToolTip.Show(String.Empty, LV_Rutas, 0)
+                m_SensorToolTip.Dispose()
                 m_SensorToolTip = Nothing
             End If
         End If
@@ -1130,6 +1131,7 @@ Partial Public Class FormVspMedir
             Dim Item As PuntoItem = Info.Item
             If Not (m_SensorToolTip Is Nothing) Then
                 m_SensorToolTip.Show(String.Empty, LV_Rutas, 0)
+                m_SensorToolTip.Dispose()
                 m_SensorToolTip = Nothing
             End If
             Dim TlTp As New ToolTip
@@ -1974,7 +1976,7 @@ Partial Public Class FormVspMedir
                 ItemPorPagina = 0
                 PrintDocument.Print()
             Catch ex As Exception
-
+                MsgBox("No se pudo imprimir la lista de puntos.", MsgBoxStyle.Critical, AppService.Name)
             End Try
         End If
     End Sub

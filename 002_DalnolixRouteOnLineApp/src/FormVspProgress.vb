@@ -220,17 +220,17 @@ Partial Public Class FormVspProgress
         ' the row is painted.
         Dim Item As FormVspMedir.AnalisisItem = CType(e.Item, FormVspMedir.AnalisisItem)
         If LV_Analisis.SelectedItems.Contains(Item) Then
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.ActiveCaption), e.Bounds)
-            ForeColorBrush = New SolidBrush(SystemColors.ActiveCaptionText)
+            e.Graphics.FillRectangle(SystemBrushes.ActiveCaption, e.Bounds)
+            ForeColorBrush = SystemBrushes.ActiveCaptionText
         ElseIf Item.BackColorIndex And &H1 Then
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), e.Bounds)
-            ForeColorBrush = New SolidBrush(SystemColors.WindowText)
+            e.Graphics.FillRectangle(SystemBrushes.Window, e.Bounds)
+            ForeColorBrush = SystemBrushes.WindowText
         Else
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Control), e.Bounds)
-            ForeColorBrush = New SolidBrush(SystemColors.ControlText)
+            e.Graphics.FillRectangle(SystemBrushes.Control, e.Bounds)
+            ForeColorBrush = SystemBrushes.ControlText
         End If
         ' Clipping to the subitem keeps icons and text from spilling into the neighbouring column.
-        e.Graphics.Clip = New Region(e.Bounds)
+        e.Graphics.SetClip(e.Bounds)
 
         If (Column Is CH_Maquina) Then
             ' The machine column always shows the Maquina icon, whatever the item's ImageIndex is.
@@ -255,11 +255,13 @@ Partial Public Class FormVspProgress
                 ForeColorBrush = New SolidBrush(Item.ProgressForeColor)
             End If
             If Item.ProgressBoldFont Then
-                Dim NewFont As Font = New Font(LV_Analisis.Font, FontStyle.Bold)
-                e.Graphics.DrawString(e.SubItem.Text, NewFont, ForeColorBrush, e.Bounds, m_ItemSFL)
+                Using NewFont As Font = New Font(LV_Analisis.Font, FontStyle.Bold)
+                    e.Graphics.DrawString(e.SubItem.Text, NewFont, ForeColorBrush, e.Bounds, m_ItemSFL)
+                End Using
             Else
                 e.Graphics.DrawString(e.SubItem.Text, LV_Analisis.Font, ForeColorBrush, e.Bounds, m_ItemSFL)
             End If
+            If Item.ProgressForeColor <> Drawing.Color.Black Then ForeColorBrush.Dispose()
             Return
         End If
         e.Graphics.DrawString(e.SubItem.Text, LV_Analisis.Font, ForeColorBrush, e.Bounds, m_ItemSFC)
@@ -267,19 +269,20 @@ Partial Public Class FormVspProgress
     Private Sub LV_Analisis_DrawColumnHeader(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawListViewColumnHeaderEventArgs) Handles LV_Analisis.DrawColumnHeader
         e.DrawBackground()
         Dim Column As ColumnHeader = LV_Analisis.Columns(e.ColumnIndex)
-        Dim ForeColorBrush As Brush = New SolidBrush(e.ForeColor)
+        Using ForeColorBrush As Brush = New SolidBrush(e.ForeColor)
 
-        If (Column Is CH_Paso) _
-                OrElse (Column Is CH_Melrerix) _
-                OrElse (Column Is CH_Canal) _
-                OrElse (Column Is CH_Variable) _
-                OrElse (Column Is CH_Espectro) _
-                OrElse (Column Is CH_FormaDeOnda) _
-                Then
-            e.Graphics.DrawString(Column.Text, e.Font, ForeColorBrush, e.Bounds, m_ItemSFC)
-            Return
-        End If
-        e.Graphics.DrawString(Column.Text, e.Font, ForeColorBrush, e.Bounds, m_ItemSFL)
+            If (Column Is CH_Paso) _
+                    OrElse (Column Is CH_Melrerix) _
+                    OrElse (Column Is CH_Canal) _
+                    OrElse (Column Is CH_Variable) _
+                    OrElse (Column Is CH_Espectro) _
+                    OrElse (Column Is CH_FormaDeOnda) _
+                    Then
+                e.Graphics.DrawString(Column.Text, e.Font, ForeColorBrush, e.Bounds, m_ItemSFC)
+                Return
+            End If
+            e.Graphics.DrawString(Column.Text, e.Font, ForeColorBrush, e.Bounds, m_ItemSFL)
+        End Using
     End Sub
     Private Sub L_Vsp1Text_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles L_Vsp1Text.Click
         Try

@@ -51,15 +51,16 @@ Friend Class IPBox
 #Region " validación de teclas pulsadas "
 
         ''' <summary>
-        ''' Allows Back, Delete, digits from both key rows, and Ctrl+C/V/X so clipboard shortcuts
-        ''' keep working. Pasted content is not checked here; TextChanged's parse deals with it.
+        ''' Allows Back, Delete, digits from both key rows (the top row without Shift, which types
+        ''' symbols), and Ctrl+C/V/X so clipboard shortcuts keep working. Pasted content is not
+        ''' checked here; TextChanged's parse deals with it.
         ''' </summary>
         Private Function IsValidKey(ByVal Key As Keys, ByVal Modificador As Keys) As Boolean
 
             If Key = Windows.Forms.Keys.Back Then Return True
             If Key = Windows.Forms.Keys.Delete Then Return True
 
-            If Key >= Windows.Forms.Keys.D0 AndAlso Key <= Windows.Forms.Keys.D9 Then Return True
+            If Key >= Windows.Forms.Keys.D0 AndAlso Key <= Windows.Forms.Keys.D9 AndAlso Modificador <> Windows.Forms.Keys.Shift Then Return True
             If Key >= Windows.Forms.Keys.NumPad0 AndAlso Key <= Windows.Forms.Keys.NumPad9 Then Return True
 
             If Modificador = Windows.Forms.Keys.Control Then
@@ -521,12 +522,12 @@ Friend Class IPBox
         Dim x As Single
 
         If Me.Enabled Then
-            pen = New Pen(SystemColors.ControlText)
+            pen = SystemPens.ControlText
         Else
-            pen = New Pen(SystemColors.GrayText)
+            pen = SystemPens.GrayText
             ' When disabled, the background is repainted in the Control colour before the grey
             ' dots are drawn.
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.Control), e.ClipRectangle)
+            e.Graphics.FillRectangle(SystemBrushes.Control, e.ClipRectangle)
         End If
 
         ' Fields start at x 4, 36, 68 and 100 and are 24 wide, leaving gaps of 28-36, 60-68 and
