@@ -574,7 +574,7 @@ Partial Public Class DEspectro
     Private Sub DibujarGrafico(ByVal g As Graphics, ByVal R As RectangleF, ByVal Exportar As Boolean, ByVal Imprimir As Boolean)
         ' The caller's clip is saved here and restored at the end, because the plot area narrows
         ' it.
-        Dim RegionOld As Region = g.Clip.Clone
+        Dim RegionOld As Region = g.Clip
         ' With a fixed width, m_Wesc keeps whatever value it already has.
         If Not AnchoEscalaFijo Then m_Wesc = GetEjeYWidth(g)
 
@@ -643,6 +643,7 @@ Partial Public Class DEspectro
             ' absolute coordinates. Assigning it under the translation would shift it.
             g.ResetTransform()
             g.Clip = RegionZoom
+            RegionZoom.Dispose()
 
             g.TranslateTransform(Xg, Yg + HeightZoom)
             ' Flips Y so the spectra can be drawn with positive amplitudes upward from the
@@ -668,6 +669,7 @@ Partial Public Class DEspectro
             DibujarTablas(g, Xg + WidthZoom, Yg, Exportar)
             g.Clip = RegionOld
         End If
+        RegionOld.Dispose()
     End Sub
 #End Region
 #End Region
@@ -675,10 +677,12 @@ Partial Public Class DEspectro
     Private Sub DibujarFondo(ByVal g As Graphics, ByVal R As RectangleF)
         Dim Pincel As New SolidBrush(Preferencias.ColorFondo)
         g.FillRectangle(Pincel, R)
+        Pincel.Dispose()
     End Sub
     Private Sub DibujarFondoInterior(ByVal g As Graphics, ByVal W As Single, ByVal H As Single)
         Dim Pincel As New SolidBrush(Preferencias.ColorGrafico)
         g.FillRectangle(Pincel, 0, -H, W, H)
+        Pincel.Dispose()
     End Sub
     Private Sub DibujarDivisiones(ByVal g As Graphics, ByVal W As Single, ByVal H As Single)
         Dim Pluma As New Pen(Preferencias.ColorDivisiones, 0.2)
@@ -725,6 +729,7 @@ Partial Public Class DEspectro
         Next
 
         g.DrawRectangle(Pluma, 0, -H, W, H)
+        Pluma.Dispose()
     End Sub
 
 #End Region

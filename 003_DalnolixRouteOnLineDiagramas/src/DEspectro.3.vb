@@ -428,9 +428,11 @@ Partial Public Class DEspectro
         '-- Máximo zoom mostramos los puntos del espectro
         If locPoints.Length * 5 < W Then
             Dim Radio As Integer = 2
-            For Each locPoint In locPoints
-                g.FillEllipse(New SolidBrush(GraficoLapiz.Color), locPoint.X - Radio, locPoint.Y - Radio, 2 * Radio, 2 * Radio)
-            Next
+            Using Pincel As New SolidBrush(GraficoLapiz.Color)
+                For Each locPoint In locPoints
+                    g.FillEllipse(Pincel, locPoint.X - Radio, locPoint.Y - Radio, 2 * Radio, 2 * Radio)
+                Next
+            End Using
         End If
 
         '-- Dibuja el cursor coincidente con la línea de referencia

@@ -266,9 +266,9 @@ Partial Public Class DEspectro
                     m_RefEtiquetas.FilaVisibles(i) = False
                 End If
             Next
-            m_RefCursorPic.Width(1, 1) = EspWidthFrecSinUnd
-            m_RefCursorPic.Width(1, 2) = EspWidthOrden
-            m_RefCursorPic.Width(1, 3) = EspWidthAmpSinUnd
+            m_RefEtiquetas.Width(1, 1) = EspWidthFrecSinUnd
+            m_RefEtiquetas.Width(1, 2) = EspWidthOrden
+            m_RefEtiquetas.Width(1, 3) = EspWidthAmpSinUnd
         Else
             m_RefEtiquetas.Visible = False
         End If

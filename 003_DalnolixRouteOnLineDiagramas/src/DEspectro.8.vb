@@ -219,7 +219,9 @@ Partial Public Class DEspectro
             RTFStr = RTFStr & m_RefSelector.GetRTFString
         End If
 
-        'Final
+        'Final: the document's header, with the title cells' colour (\cbpat1), and its two groups
+        ' closed.
+        RTFStr = "{\rtf1\ansi\deff0{\fonttbl{\f0 " & Preferencias.Fuente.Name & ";}}{\colortbl ;\red211\green211\blue211;}{\f0" & RTFStr
         RTFStr = RTFStr & "}"
         RTFStr = RTFStr & "}"
 

@@ -42,10 +42,10 @@ Partial Public Class DEspectro
     ''' These user32 calls have to run in the order OpenClipboard, EmptyClipboard, SetClipboardData,
     ''' CloseClipboard. Until CloseClipboard runs, other applications cannot use the clipboard.
     ''' </summary>
-    Private Declare Function SetClipboardData Lib "user32" (ByVal wFormat As Long, ByVal hMem As IntPtr) As Long
-    Private Declare Function EmptyClipboard Lib "user32" () As Long
-    Private Declare Function CloseClipboard Lib "user32" () As Long
-    Private Declare Function OpenClipboard Lib "user32" (ByVal hwnd As IntPtr) As Long
+    Private Declare Function SetClipboardData Lib "user32" (ByVal wFormat As Integer, ByVal hMem As IntPtr) As IntPtr
+    Private Declare Function EmptyClipboard Lib "user32" () As Integer
+    Private Declare Function CloseClipboard Lib "user32" () As Integer
+    Private Declare Function OpenClipboard Lib "user32" (ByVal hwnd As IntPtr) As Integer
 
 #End Region
 
@@ -349,9 +349,9 @@ Partial Public Class DEspectro
 
             If m_RefLineas IsNot Nothing AndAlso m_RefLineas.Length > 0 AndAlso m_RefVisible Then
                 ' Reference values of zero or less are ignored; a larger positive reference
-                ' maximum widens the axis so both traces fit.
+                ' maximum, or a smaller positive minimum, widens the axis so both traces fit.
                 If m_RefMax > 0 And m_RefMax > Max Then Max = m_RefMax
-                If m_RefMin > 0 And m_RefMin > Min Then Min = m_RefMin
+                If m_RefMin > 0 And m_RefMin < Min Then Min = m_RefMin
             End If
 
             Me.EjeYMax = SetEscala125(Max)
@@ -418,7 +418,7 @@ Partial Public Class DEspectro
 
             If m_RefLineas IsNot Nothing AndAlso m_RefLineas.Length > 0 AndAlso m_RefVisible Then
                 If m_RefMax > 0 And m_RefMax > Max Then Max = m_RefMax
-                If m_RefMin > 0 And m_RefMin > Min Then Min = m_RefMin
+                If m_RefMin > 0 And m_RefMin < Min Then Min = m_RefMin
             End If
 
             ' Only the scale currently shown is checked, so the other axis may still differ while
@@ -430,7 +430,7 @@ Partial Public Class DEspectro
                     ' the adjustment does.
                     If Me.m_EjeYMax <> SetEscala125(Max) Then Return True
                 Case Else
-                    If Me.m_EjeYLogMax <> Math.Ceiling(Math.Log10(Max)) Then Return True
+                    If Me.m_EjeYLogMax <> Math.Ceiling(Math.Log10(Math.Max(0.00001, Max))) Then Return True
                     If Me.m_EjeYLogMin <> Math.Floor(Math.Log10(Math.Max(0.000001, Min))) Then Return True
             End Select
 
@@ -442,7 +442,7 @@ Partial Public Class DEspectro
                 Case EscAmp.Lineal
                     If Me.m_EjeYMax <> SetEscala125(Max) Then Return True
                 Case Else
-                    If Me.m_EjeYLogMax <> Math.Ceiling(Math.Log10(Max)) Then Return True
+                    If Me.m_EjeYLogMax <> Math.Ceiling(Math.Log10(Math.Max(0.00001, Max))) Then Return True
                     If Me.m_EjeYLogMin <> Math.Floor(Math.Log10(Math.Max(0.000001, Min))) Then Return True
             End Select
         End If

@@ -23,10 +23,10 @@ Public Class DFormaDeOnda
                     ControlStyles.UserPaint, True)
     End Sub
 
-    Private Declare Function SetClipboardData Lib "user32" (ByVal wFormat As Long, ByVal hMem As IntPtr) As Long
-    Private Declare Function EmptyClipboard Lib "user32" () As Long
-    Private Declare Function CloseClipboard Lib "user32" () As Long
-    Private Declare Function OpenClipboard Lib "user32" (ByVal hwnd As IntPtr) As Long
+    Private Declare Function SetClipboardData Lib "user32" (ByVal wFormat As Integer, ByVal hMem As IntPtr) As IntPtr
+    Private Declare Function EmptyClipboard Lib "user32" () As Integer
+    Private Declare Function CloseClipboard Lib "user32" () As Integer
+    Private Declare Function OpenClipboard Lib "user32" (ByVal hwnd As IntPtr) As Integer
 #End Region
 
 #Region "Paint del DiagramaDeFdo"
@@ -1018,7 +1018,7 @@ Public Class DFormaDeOnda
     Private m_CursorPerdDelta As Single
     Private m_CursorPerdXMoviendo As Boolean
     Private m_CursorPerdDeltaMoviendo As Boolean
-    Private m_CursorPerdDeltaIndice As Integer
+    Private m_CursorPerdDeltaIndice As Integer = 1
     Event OnCursorPerdChanged(ByVal X As Single, ByVal Delta As Single)
     Event OnCursorPerdVisibleChanged()
     ''' <summary>
@@ -1036,7 +1036,7 @@ Public Class DFormaDeOnda
                 If m_CursorPerdVisible = True Then
                     If SetCursorPerd() = False Then
                         If m_CursorPerdX <= m_EjeXMin OrElse _
-                           m_CursorPerdX >= (m_EjeXMin + m_EjeXMax) / Preferencias.FdoDivisionesX Then
+                           m_CursorPerdX >= m_EjeXMin + (m_EjeXMax - m_EjeXMin) / Preferencias.FdoDivisionesX Then
                             m_CursorPerdX = m_EjeXMin + (m_EjeXMax - m_EjeXMin) / Preferencias.FdoDivisionesX / 2
                             m_CursorPerdDelta = (m_EjeXMax - m_EjeXMin) / Preferencias.FdoDivisionesX
                         End If
@@ -1309,7 +1309,7 @@ Public Class DFormaDeOnda
         ElseIf m_CursorPerdVisible And Me.CursorActivo = TipoDeCursor.PeriodoDelta Then
             Me.Cursor = Cursors.VSplit
             m_CursorPerdDeltaMoviendo = True
-            ' Reuses the line index from the last periodic-line drag.
+            ' Reuses the line index from the last periodic-line drag (the first line before any).
             Me.CursorPerdDelta = (GetXFromPosicion(e.X) - m_CursorPerdX) / m_CursorPerdDeltaIndice
             Return True
         Else
@@ -1768,18 +1768,20 @@ Public Class DFormaDeOnda
         End Function
         ''' <summary>
         ''' The clipboard takes ownership of the handle it receives, so it is given a copy and
-        ''' the metafile's own handle is deleted. After GetHenhmetafile, the Metafile object is
-        ''' no longer valid. Returns True only if the clipboard accepted the copy.
+        ''' the metafile's own handle is deleted, and the copy too when the clipboard did not take
+        ''' it. After GetHenhmetafile, the Metafile object is no longer valid. Returns True only if
+        ''' the clipboard accepted the copy.
         ''' </summary>
         Public Shared Function PutEnhMetafileOnClipboard(ByVal hWnd As IntPtr, ByVal mf As Metafile) As Boolean
             Dim Resultado As Boolean = False
             Dim Ptr_hEmf As IntPtr = mf.GetHenhmetafile
             If Not Ptr_hEmf.Equals(New IntPtr(0)) Then
                 Dim Ptr_BPMTarget As IntPtr = CopyEnhMetaFile(Ptr_hEmf, New IntPtr(0))
-                If Not Ptr_BPMTarget.Equals(New IntPtr(0)) AndAlso OpenClipboard(hWnd) AndAlso EmptyClipboard() Then
-                    Resultado = SetClipboardData(14, Ptr_BPMTarget).Equals(Ptr_BPMTarget)
+                If Not Ptr_BPMTarget.Equals(New IntPtr(0)) AndAlso OpenClipboard(hWnd) Then
+                    If EmptyClipboard() Then Resultado = SetClipboardData(14, Ptr_BPMTarget).Equals(Ptr_BPMTarget)
                     CloseClipboard()
                 End If
+                If Not Resultado AndAlso Not Ptr_BPMTarget.Equals(New IntPtr(0)) Then DeleteEnhMetaFile(Ptr_BPMTarget)
                 DeleteEnhMetaFile(Ptr_hEmf)
             End If
             Return Resultado
@@ -1810,6 +1812,8 @@ Public Class DFormaDeOnda
             If Texto.Length > 0 Then Texto &= " \pard   \par"
             Texto &= m_RefSelector.GetRTFString()
         End If
+        ' The document's header, with the title cells' colour (\cbpat1), and its two groups closed.
+        Texto = "{\rtf1\ansi\deff0{\fonttbl{\f0 " & Preferencias.Fuente.Name & ";}}{\colortbl ;\red211\green211\blue211;}{\f0" & Texto
         Texto &= "}"
         Texto &= "}"
         Dim [DO] As New DataObject
@@ -1962,12 +1966,12 @@ Public Class DFormaDeOnda
             Next
         ElseIf TextWidth < 8 * W / Preferencias.FdoDivisionesX / 3 Then
             SFm.Alignment = StringAlignment.Center
-            For i As Integer = 4 To CInt(Preferencias.FdoDivisionesX / 4 - 1) Step 4
+            For i As Integer = 4 To CInt(Preferencias.FdoDivisionesX / 2 - 1) Step 4
                 Pos = i * W / Preferencias.FdoDivisionesX
                 Text = ValorEjeXToString(m_EjeXMin + i * Escala / Preferencias.FdoDivisionesX, Escala, 3)
                 g.DrawString(Text, Preferencias.Fuente, SB, Pos, 3, SFm)
             Next
-            For i As Integer = Preferencias.FdoDivisionesX - 4 To CInt(Preferencias.FdoDivisionesX / 4 - 1) Step -4
+            For i As Integer = Preferencias.FdoDivisionesX - 4 To CInt(Preferencias.FdoDivisionesX / 2 - 1) Step -4
                 Pos = i * W / Preferencias.FdoDivisionesX
                 Text = ValorEjeXToString(m_EjeXMin + i * Escala / Preferencias.FdoDivisionesX, Escala, 3)
                 g.DrawString(Text, Preferencias.Fuente, SB, Pos, 3, SFm)
@@ -2284,9 +2288,11 @@ Public Class DFormaDeOnda
         If Points.Length * 5 < W Then
             'A medida que se amplia el gráfico se dibujan los puntos.
             Dim R As Integer = 2
-            For Each p As PointF In Points
-                g.FillEllipse(New SolidBrush(FdoPen.Color), p.X - R, p.Y - R, 2 * R, 2 * R)
-            Next
+            Using Pincel As New SolidBrush(FdoPen.Color)
+                For Each p As PointF In Points
+                    g.FillEllipse(Pincel, p.X - R, p.Y - R, 2 * R, 2 * R)
+                Next
+            End Using
             PuntosDibujados = True
         End If
 

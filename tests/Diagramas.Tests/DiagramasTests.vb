@@ -1,5 +1,8 @@
 Imports Xunit
 
+' The plots measure text through libgdiplus, which crashes when two threads do so at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class DEspectroTests
 
     ''' <summary>400 lines up to 1000 Hz, 0.1 everywhere and a peak of 3 at line 100 (250 Hz).</summary>
@@ -76,6 +79,37 @@ Public Class DEspectroTests
         Dim rtf = CStr(Clipboard.GetData(DataFormats.Rtf))
         Assert.Contains("3.00 \cell", rtf)
         Assert.Contains("250 Hz\cell", rtf)
+        AssertWholeRtf(rtf)
+    End Sub
+
+    ''' <summary>An RTF document: its header first, as many groups closed as opened.</summary>
+    Friend Shared Sub AssertWholeRtf(ByVal rtf As String)
+        Assert.StartsWith("{\rtf1", rtf)
+        Assert.Equal(rtf.Count(Function(c) c = "{"c), rtf.Count(Function(c) c = "}"c))
+    End Sub
+
+    Private Class Etiqueta
+        Implements DEspectro.IEtiqueta
+        Public ReadOnly Property Nombre As String = "1X" Implements DEspectro.IEtiqueta.Nombre
+        Public Property Valor As Single = 0.5F Implements DEspectro.IEtiqueta.Valor
+        Public Function GetFrecuencia(ByVal RpmValida As Boolean, ByVal Rpm As Single) As Single Implements DEspectro.IEtiqueta.GetFrecuencia
+            Return 250.0F
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub LabelsTableIsSizedForItsValues()
+        Dim d = NewSpectrum()
+        d.AjustarEjeY()
+        d.Etiquetas.Add(New Etiqueta)
+        d.EtiquetasVisibles = True
+        Draw(d)
+        Dim Tabla As Object = GetType(DEspectro).GetField("m_RefEtiquetas", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(d)
+        Assert.Equal("1X", Tabla.Texto(1, 0))
+        ' The value columns take the widths of their values, as the other tables' do.
+        For Columna = 1 To 3
+            Assert.True(Tabla.Width(1, Columna) > 0, "columna " & Columna)
+        Next
     End Sub
 
     <Fact>
@@ -93,6 +127,31 @@ Public Class DEspectroTests
         Assert.InRange(dark, 200, 40000)
         ' The outer frame is black.
         Assert.Equal(Color.Black.ToArgb(), bmp.GetPixel(0, 200).ToArgb())
+    End Sub
+
+End Class
+
+Public Class DFormaDeOndaTests
+
+    <Fact>
+    Public Sub PeriodicCursorKeysAndTablesOnTheClipboard()
+        Dim d As New DFormaDeOnda With {.Size = New Size(640, 400), .Fs = 1000.0F, .Xmax = 0.999F, .Intervalo = 0.999F, .Muestras = Enumerable.Range(0, 1000).Select(Function(i) CSng(Math.Sin(i / 10))).ToArray()}
+        d.AjustarEjeX()
+        d.AjustarEjeY()
+        d.CursorPpalVisible = True
+        d.CursorPerdVisible = True
+        ' The host sets the spacing; an arrow then moves the first periodic line.
+        d.CursorPerdDelta = 0.1F
+        GetType(DFormaDeOnda).GetMethod("CursorKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(d, New Object() {Keys.Right})
+        Assert.Equal(0.1F + (d.EjeXMax - d.EjeXMin) / 5 / Preferencias.FdoDivisionesX, d.CursorPerdDelta, 4)
+
+        Using g = Graphics.FromImage(New Bitmap(640, 400))
+            d.Imprimir(g, New RectangleF(0, 0, 640, 400))
+        End Using
+        d.CopiarTablas()
+        Dim rtf = CStr(Clipboard.GetData(DataFormats.Rtf))
+        Assert.Contains("\cell", rtf)
+        DEspectroTests.AssertWholeRtf(rtf)
     End Sub
 
 End Class
