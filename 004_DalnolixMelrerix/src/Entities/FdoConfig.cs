@@ -149,10 +149,9 @@ namespace Dalnolix.Melrerix.Entities
 		{
 			get
 			{
-				// Integer overflow happens before the float conversion, so counts above about 2.1
-				// million wrap. At 1000 samples and 2000 Hz this gives 500 ms; a zero rate gives
-				// infinity, and the int cast of that is unspecified.
-				return (int)((float)(m_CantidadDeMuestras * 1000) / (double)m_FrecuenciaDeMuestreo);
+				// At 1000 samples and 2000 Hz this gives 500 ms; a zero rate gives infinity, and the
+				// int cast of that is unspecified.
+				return (int)((float)((long)m_CantidadDeMuestras * 1000) / (double)m_FrecuenciaDeMuestreo);
 			}
 		}
 
@@ -161,8 +160,8 @@ namespace Dalnolix.Melrerix.Entities
 			get
 			{
 				// Integer arithmetic truncates: 400000 samples give 2650, while fewer than about
-				// 151 samples give 0. Counts above about 810000 overflow the multiplication.
-				return m_CantidadDeMuestras * 2650 / 400000;
+				// 151 samples give 0.
+				return (int)((long)m_CantidadDeMuestras * 2650 / 400000);
 			}
 		}
 
