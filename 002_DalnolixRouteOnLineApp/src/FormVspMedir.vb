@@ -114,7 +114,7 @@ Partial Public Class FormVspMedir
         Public Sub GuardarMedidion()
             If Medir AndAlso Pfo.Estado = FdoConfig.EstadoDeMedicion.Transmitido AndAlso Pfo.Resultado = FdoConfig.ResultadoDeMedicion.MedicionCompleta Then
                 For Each AnlData As AnalisisData In Anls
-                    If AnlData.Anl.Tipo = Analisis.ETipoDeAnalisis.Fdo Then
+                    If AnlData.Anl.Tipo = Analisis.ETipoDeAnalisis.FormaDeOnda Then
                         ' Raw-waveform analyses take at most 40960 samples, the same cap applied
                         ' when the capture was planned.
                         Dim CantMuestras As Integer = Math.Min(AnlData.Anl.Cantidad, 40960)
@@ -131,7 +131,7 @@ Partial Public Class FormVspMedir
                         AnlData.Datos = Datos
                         AnlData.Anl.KC = Pfo.KConv
                         AnlData.Anl.Fecha = Pfo.FechaDeMedicion
-                    ElseIf AnlData.Anl.Tipo = Analisis.ETipoDeAnalisis.FFT Then
+                    ElseIf AnlData.Anl.Tipo = Analisis.ETipoDeAnalisis.Espectro Then
                         Dim KC As Single, Fres As Single
                         Dim KcDatos As Double
                         ' Averages are capped to what fits in 40960 samples, with the same
@@ -198,7 +198,7 @@ Partial Public Class FormVspMedir
             SubItems.Add("----")
 
             Checked = True
-            If m_Punto.Sensor = Punto.ESensor.Manual Then
+            If m_Punto.Sensor = Punto.ESensor.Acelerometro Then
                 Select Case m_Punto.Direccion
                     Case Punto.EDireccion.Vertical
                         Me.ImageIndex = EIcon.PuntoVertical
@@ -209,7 +209,7 @@ Partial Public Class FormVspMedir
                 End Select
             ElseIf m_Punto.Sensor = Punto.ESensor.Corriente Then
                 Me.ImageIndex = EIcon.PuntoDeCorriente
-            ElseIf m_Punto.Sensor = Punto.ESensor.Dalnolix Then
+            ElseIf m_Punto.Sensor = Punto.ESensor.Velocidad Then
                 Select Case m_Punto.Direccion
                     Case Punto.EDireccion.Vertical
                         Me.ImageIndex = EIcon.PuntoVertical
@@ -451,9 +451,9 @@ Partial Public Class FormVspMedir
             Dim TxtFdo As String = "----"
             For Each AnlData As AnalisisData In m_Anl.Anls
                 Select Case AnlData.Anl.Tipo
-                    Case Global.Dalnolix.VCR.Entities.Analisis.ETipoDeAnalisis.Fdo
+                    Case Global.Dalnolix.VCR.Entities.Analisis.ETipoDeAnalisis.FormaDeOnda
                         TxtFdo = AnlData.Anl.Cantidad.ToString() & " muestras"
-                    Case Global.Dalnolix.VCR.Entities.Analisis.ETipoDeAnalisis.FFT
+                    Case Global.Dalnolix.VCR.Entities.Analisis.ETipoDeAnalisis.Espectro
                         TxtFft = AnlData.Anl.Cantidad.ToString() & " líneas"
                 End Select
             Next
@@ -469,7 +469,7 @@ Partial Public Class FormVspMedir
             Me.SubItems.Add("")
             Me.Checked = False
 
-            If m_Anl.Punto.Sensor = Punto.ESensor.Manual Then
+            If m_Anl.Punto.Sensor = Punto.ESensor.Acelerometro Then
                 Select Case m_Anl.Punto.Direccion
                     Case Punto.EDireccion.Vertical
                         Me.ImageIndex = EIcon.PuntoVertical
@@ -480,7 +480,7 @@ Partial Public Class FormVspMedir
                 End Select
             ElseIf m_Anl.Punto.Sensor = Punto.ESensor.Corriente Then
                 Me.ImageIndex = EIcon.PuntoDeCorriente
-            ElseIf m_Anl.Punto.Sensor = Punto.ESensor.Dalnolix Then
+            ElseIf m_Anl.Punto.Sensor = Punto.ESensor.Velocidad Then
                 Select Case m_Anl.Punto.Direccion
                     Case Punto.EDireccion.Vertical
                         Me.ImageIndex = EIcon.PuntoVertical
@@ -1193,7 +1193,7 @@ Partial Public Class FormVspMedir
                         Exit While
                     End If
 
-                    If Pnt.Sensor = Punto.ESensor.Manual Then
+                    If Pnt.Sensor = Punto.ESensor.Acelerometro Then
                         m_PntTotal += 1
                         ' Points beyond the available channels still count toward m_PntTotal. They
                         ' get no item and no analyses, and Load warns about them.
@@ -1336,7 +1336,7 @@ Partial Public Class FormVspMedir
     ''' non-positive rate, count or average, or an unmapped variable, returns Nothing.
     ''' </summary>
     Private Function GetAnlPFdo(ByVal Anl As Analisis, ByVal Chn As Integer) As FdoConfig
-        If Anl.Tipo = Analisis.ETipoDeAnalisis.FFT Then
+        If Anl.Tipo = Analisis.ETipoDeAnalisis.Espectro Then
             Dim Fs As Single = AnlEspGetFs(Anl.Frecuencia)
             Dim Promedios As Integer = Math.Min(Anl.Promedios, Dsp.GetMaxPromedios(40960, Anl.Cantidad, 0.75F, 0.21875F))
             Dim CantMuestras As Integer = Dsp.GetCantMuestras(Anl.Cantidad, Promedios, 0.75F, 0.21875F)
@@ -1352,7 +1352,7 @@ Partial Public Class FormVspMedir
             Else
                 GetAnlPFdo = New FdoConfig() With {.Canal = Chn, .Variable = Var, .FrecuenciaDeMuestreo = Fs, .CantidadDeMuestras = CantMuestras}
             End If
-        ElseIf Anl.Tipo = Analisis.ETipoDeAnalisis.Fdo Then
+        ElseIf Anl.Tipo = Analisis.ETipoDeAnalisis.FormaDeOnda Then
             Dim Fs As Single = AnlFdoGetFs(Anl.Frecuencia)
             Dim CantMuestras As Integer = Math.Min(Anl.Cantidad, 40960)
             Dim Var As FdoConfig.TipoDeVariable = AnlGetVar(Anl.Variable)

@@ -37,12 +37,12 @@ Public Class VcrServiceTests
         Assert.Equal(2, f.Puntos(1).Analisis)
         Dim a1 = f.Analisis(0)
         Assert.True(a1.Anl.MedicionRealizada)
-        Assert.Equal(Analisis.ETipoDeAnalisis.FFT, a1.Anl.Tipo)
+        Assert.Equal(Analisis.ETipoDeAnalisis.Espectro, a1.Anl.Tipo)
         Assert.Equal(Analisis.EVariable.Velocidad, a1.Anl.Variable)
         Assert.Equal({1200, 3, 4}, {a1.Anl.Frecuencia, a1.Anl.Cantidad, a1.Anl.Promedios})
         Assert.Equal(0.5F, a1.Anl.KC)
         Assert.Equal({1, 2, 3, 4, 0, 0, 0, 0, 9}, a1.Datos.SelectMany(Function(w) {CInt(w.h), CInt(w.m), CInt(w.l)}))
-        Assert.Equal(Analisis.ETipoDeAnalisis.Fdo, f.Analisis(2).Anl.Tipo)
+        Assert.Equal(Analisis.ETipoDeAnalisis.FormaDeOnda, f.Analisis(2).Anl.Tipo)
         Assert.Equal(1, f.Analisis(2).Anl.Punto)
     End Sub
 

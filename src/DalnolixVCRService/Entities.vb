@@ -42,8 +42,6 @@ Namespace Global.Dalnolix.VCR.Entities
             Acelerometro
             Corriente
             Velocidad
-            Manual = Acelerometro
-            Dalnolix = Velocidad
         End Enum
 
         Public Enum EDireccion
@@ -100,8 +98,6 @@ Namespace Global.Dalnolix.VCR.Entities
         Public Enum ETipoDeAnalisis
             Espectro
             FormaDeOnda
-            FFT = Espectro
-            Fdo = FormaDeOnda
         End Enum
 
         Public Enum EVariable

@@ -235,7 +235,7 @@ Public Class VcrService
 
     Private Shared Function ObjectToByte(ByVal Obj As Object) As Byte()
 
-        Dim Datos((Marshal.SizeOf(Obj.GetType) - 1)) As Byte
+        Dim Datos(Marshal.SizeOf(Obj.GetType) - 1) As Byte
         ' Pinned so the array cannot move while StructureToPtr writes through its address.
         Dim GH As GCHandle = GCHandle.Alloc(Datos, GCHandleType.Pinned)
         Marshal.StructureToPtr(Obj, GH.AddrOfPinnedObject, False)
