@@ -112,7 +112,7 @@ Partial Public Class FormVspMedir
         ''' is shared, so every analysis in Anls reads from the same Pfo.Muestras.
         ''' </summary>
         Public Sub GuardarMedidion()
-            If Medir AndAlso Pfo.Estado = FdoConfig.EstadoDeMedicion.Transmitido AndAlso Pfo.Resultado = FdoConfig.ResultadoDeMedicion.MedicionCompleta Then
+            If Medir AndAlso Pfo.Estado = FdoConfig.EstadoDeMedicion.Terminado AndAlso Pfo.Resultado = FdoConfig.ResultadoDeMedicion.Ok Then
                 For Each AnlData As AnalisisData In Anls
                     If AnlData.Anl.Tipo = Analisis.ETipoDeAnalisis.FormaDeOnda Then
                         ' Raw-waveform analyses take at most 40960 samples, the same cap applied
@@ -528,7 +528,7 @@ Partial Public Class FormVspMedir
         Public Sub UpdateItem()
             Dim Txt As String = ""
             Select Case m_Estado
-                Case FdoConfig.EstadoDeMedicion.Inicio
+                Case FdoConfig.EstadoDeMedicion.None
                     m_ProgressBoldFont = False
                     m_ProgressForeColor = [Color].Black
                     Txt = ""
@@ -542,45 +542,45 @@ Partial Public Class FormVspMedir
                     m_ProgressBoldFont = True
                     m_ProgressForeColor = [Color].Green
                     Txt = String.Format("TRANSMITIENDO ({0}%)", CInt(100 * m_CantidadDeMuestrasTransmitidas / m_Anl.Pfo.CantidadDeMuestras).ToString())
-                Case FdoConfig.EstadoDeMedicion.Transmitido
+                Case FdoConfig.EstadoDeMedicion.Terminado
                     m_ProgressBoldFont = False
-                    If m_Resultado = FdoConfig.ResultadoDeMedicion.MedicionCompleta Then
+                    If m_Resultado = FdoConfig.ResultadoDeMedicion.Ok Then
                         m_ProgressForeColor = [Color].Green
                     Else
                         m_ProgressForeColor = [Color].Red
                     End If
                     Select Case m_Resultado
-                        Case FdoConfig.ResultadoDeMedicion.MedicionCompleta
+                        Case FdoConfig.ResultadoDeMedicion.Ok
                             Txt = "MEDIDO"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeInicio
+                        Case FdoConfig.ResultadoDeMedicion.PFdoStartError
                             Txt = "NO MEDIDO (Error de Inicio)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeInstrumentacion
+                        Case FdoConfig.ResultadoDeMedicion.VspDesconectado
                             Txt = "NO MEDIDO (Melrerix Desconectado)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeCanalDeshabilitado
+                        Case FdoConfig.ResultadoDeMedicion.VspChnDisable
                             Txt = "NO MEDIDO (Canal deshabilitado)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeTipoDeSensor
+                        Case FdoConfig.ResultadoDeMedicion.VspSnsError
                             Txt = "NO MEDIDO (Sensor mal configurador)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeFrecuenciaDeMuestreo
+                        Case FdoConfig.ResultadoDeMedicion.VspFsAdError
                             Txt = "NO MEDIDO (Frecuencia de muestreo mal configurada)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeCanalNoDefinido
+                        Case FdoConfig.ResultadoDeMedicion.CfgChnError
                             Txt = "NO MEDIDO (Canal no permitido)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeDisponibilidadDeCanal
+                        Case FdoConfig.ResultadoDeMedicion.CfgChnNotAvailable
                             Txt = "NO MEDIDO (Canal no disponible)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeDisponibilidadDeVariable
+                        Case FdoConfig.ResultadoDeMedicion.CfgVarError
                             Txt = "NO MEDIDO (Variable no disponible)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeDisponibilidadDeFrecuencia
+                        Case FdoConfig.ResultadoDeMedicion.CfgFsError
                             Txt = "NO MEDIDO (Frecuencia no disponible)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeMemoriaInsuficiente
+                        Case FdoConfig.ResultadoDeMedicion.CfgMemError
                             Txt = "NO MEDIDO (Memoria insuficiente)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeFallaDeSensor
+                        Case FdoConfig.ResultadoDeMedicion.ChnNotReady
                             Txt = "NO MEDIDO (Falla de Sensor)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeCommunicacion
+                        Case FdoConfig.ResultadoDeMedicion.CommunicationError
                             Txt = "NO MEDIDO (Error de comunicación)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeTiempoDeMedicion
+                        Case FdoConfig.ResultadoDeMedicion.MeasureTimeOut
                             Txt = "NO MEDIDO (Medición no completada a tiempo)"
-                        Case FdoConfig.ResultadoDeMedicion.ErrorDeRango
+                        Case FdoConfig.ResultadoDeMedicion.OverFlow
                             Txt = "NO MEDIDO (Fuera de Rango)"
-                        Case FdoConfig.ResultadoDeMedicion.Cancelado
+                        Case FdoConfig.ResultadoDeMedicion.MeasureCancel
                             Txt = "NO MEDIDO (Medición Cancelada)"
                         Case Else
                             Txt = "NO MEDIDO"
@@ -1478,13 +1478,13 @@ Partial Public Class FormVspMedir
     End Sub
 
     Private Sub Vsp1OnConnectionStatusChangeHnd(ByVal status As VspService.CxStatus)
-        If status = VspService.CxStatus.Connected Then
+        If status = VspService.CxStatus.Conectado Then
             L_Vsp1Status.Text = "CONECTADO"
             L_Vsp1Status.ForeColor = [Color].Green
-        ElseIf status = VspService.CxStatus.Connecting Then
+        ElseIf status = VspService.CxStatus.Conectando Then
             L_Vsp1Status.Text = "CONECTANDO"
             L_Vsp1Status.ForeColor = [Color].Orange
-        ElseIf status = VspService.CxStatus.Disconnected Then
+        ElseIf status = VspService.CxStatus.Desconectado Then
             L_Vsp1Status.Text = "DESCONECTADO"
             L_Vsp1Status.ForeColor = [Color].Red
         End If
@@ -1499,13 +1499,13 @@ Partial Public Class FormVspMedir
     End Sub
 
     Private Sub Vsp2OnConnectionStatusChangeHnd(ByVal status As VspService.CxStatus)
-        If status = VspService.CxStatus.Connected Then
+        If status = VspService.CxStatus.Conectado Then
             L_Vsp2Status.Text = "CONECTADO"
             L_Vsp2Status.ForeColor = [Color].Green
-        ElseIf status = VspService.CxStatus.Connecting Then
+        ElseIf status = VspService.CxStatus.Conectando Then
             L_Vsp2Status.Text = "CONECTANDO"
             L_Vsp2Status.ForeColor = [Color].Orange
-        ElseIf status = VspService.CxStatus.Disconnected Then
+        ElseIf status = VspService.CxStatus.Desconectado Then
             L_Vsp2Status.Text = "DESCONECTADO"
             L_Vsp2Status.ForeColor = [Color].Red
         End If
@@ -1558,7 +1558,7 @@ Partial Public Class FormVspMedir
                 Dim Chn As Integer = It.Channel - 1
                 Dim VariableChn As Single
 
-                If Vsp.ConnectionStatus <> VspService.CxStatus.Connected Then
+                If Vsp.ConnectionStatus <> VspService.CxStatus.Conectado Then
                     It.SensorReady = False
                     It.SensorToolTipTittle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
                     It.SensorToolTipText = "Melrerix desconectado."
@@ -1566,7 +1566,7 @@ Partial Public Class FormVspMedir
                     It.SensorReady = False
                     It.SensorToolTipTittle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
                     It.SensorToolTipText = "Canal no disponible." & ControlChars.NewLine & "Verifique el modelo del Melrerix configurado."
-                ElseIf Vsp.GetChnTipoDeSensor(Chn) = VspService.TipoDeSensor.Deshabilitado Then
+                ElseIf Vsp.GetChnTipoDeSensor(Chn) = VspService.TipoDeSensor.None Then
                     It.SensorReady = False
                     It.SensorToolTipTittle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
                     It.SensorToolTipText = "Canal deshabilitado." & ControlChars.NewLine & "Utilice el Confix para habilitar el canal " & It.Channel.ToString() & "."
@@ -1592,25 +1592,25 @@ Partial Public Class FormVspMedir
 
                     ' A variable the service cannot supply is stored as -1, and the list shows
                     ' "----" for it.
-                    If Vsp.GetVariable(VariableChn, Chn, VspService.TipoDeVariable.Aceleracion) Then
+                    If Vsp.GetVariable(VariableChn, Chn, VspService.TipoDeVariable.Acl) Then
                         It.Acl = VariableChn
                     Else
                         It.Acl = -1.0F
                     End If
 
-                    If Vsp.GetVariable(VariableChn, Chn, VspService.TipoDeVariable.Velocidad) Then
+                    If Vsp.GetVariable(VariableChn, Chn, VspService.TipoDeVariable.Vel) Then
                         It.Vel = VariableChn
                     Else
                         It.Vel = -1.0F
                     End If
 
-                    If Vsp.GetVariable(VariableChn, Chn, VspService.TipoDeVariable.Desplazamiento) Then
+                    If Vsp.GetVariable(VariableChn, Chn, VspService.TipoDeVariable.Des) Then
                         It.Des = VariableChn
                     Else
                         It.Des = -1.0F
                     End If
 
-                    If Vsp.GetVariable(VariableChn, Chn, VspService.TipoDeVariable.Envolvente) Then
+                    If Vsp.GetVariable(VariableChn, Chn, VspService.TipoDeVariable.Env) Then
                         It.Env = VariableChn
                     Else
                         It.Env = -1.0F
@@ -1912,9 +1912,9 @@ Partial Public Class FormVspMedir
                 It.UpdateItem()
                 m_AnlTotal += It.Analisis.Anls.Count
                 Muestras += It.CantidadDeMuestras
-                If It.Estado = FdoConfig.EstadoDeMedicion.Transmitido Then
+                If It.Estado = FdoConfig.EstadoDeMedicion.Terminado Then
                     Medidos += It.CantidadDeMuestras
-                    If It.Resultado = FdoConfig.ResultadoDeMedicion.MedicionCompleta Then
+                    If It.Resultado = FdoConfig.ResultadoDeMedicion.Ok Then
                         m_AnlMedidos += It.Analisis.Anls.Count
                     End If
                 ElseIf It.Estado = FdoConfig.EstadoDeMedicion.Midiendo Or It.Estado = FdoConfig.EstadoDeMedicion.Transmitiendo Then
@@ -1943,9 +1943,9 @@ Partial Public Class FormVspMedir
                 It.UpdateItem()
                 m_AnlTotal += It.Analisis.Anls.Count
                 Muestras += It.CantidadDeMuestras
-                If It.Estado = FdoConfig.EstadoDeMedicion.Transmitido Then
+                If It.Estado = FdoConfig.EstadoDeMedicion.Terminado Then
                     Medidos += It.CantidadDeMuestras
-                    If It.Resultado = FdoConfig.ResultadoDeMedicion.MedicionCompleta Then
+                    If It.Resultado = FdoConfig.ResultadoDeMedicion.Ok Then
                         m_AnlMedidos += It.Analisis.Anls.Count
                     End If
                 ElseIf It.Estado = FdoConfig.EstadoDeMedicion.Midiendo Or It.Estado = FdoConfig.EstadoDeMedicion.Transmitiendo Then

@@ -50,15 +50,15 @@ public class VspServiceTests
         var (dev, vsp) = Start("127.0.0.11", "2:100");
         using (vsp)
         {
-            Assert.Equal(VspService.CxStatus.Connected, vsp.ConnectionStatus);
+            Assert.Equal(VspService.CxStatus.Conectado, vsp.ConnectionStatus);
             Assert.Equal(400u, vsp.Modelo);
             Assert.Equal(24000f, vsp.GetFrecuenciaDeMuestreo());
             Assert.Equal(VspService.TipoDeSensor.Acelerometro, vsp.GetChnTipoDeSensor(0));
             Assert.True(vsp.GetChnReady(0));
             float v = 0;
-            Assert.True(vsp.GetVariable(ref v, 0, VspService.TipoDeVariable.Aceleracion));
+            Assert.True(vsp.GetVariable(ref v, 0, VspService.TipoDeVariable.Acl));
             Assert.Equal(2 / Math.Sqrt(2), v, 3);
-            Assert.True(vsp.GetVariable(ref v, 0, VspService.TipoDeVariable.Velocidad));
+            Assert.True(vsp.GetVariable(ref v, 0, VspService.TipoDeVariable.Vel));
             Assert.Equal(2 * 9806.65 / (2 * Math.PI * 100) / Math.Sqrt(2), v, 2);
             Assert.False(vsp.GetVariable(ref v, 0, VspService.TipoDeVariable.VarRms));
         }
@@ -75,8 +75,8 @@ public class VspServiceTests
             var cfg = new FdoConfig { Canal = 1, Variable = FdoConfig.TipoDeVariable.Aceleracion, FrecuenciaDeMuestreo = 6000f, CantidadDeMuestras = 6000 };
             vsp.OnPFdoStatusUpdated += () => states.Add(cfg.Estado);
             Assert.False(Run(vsp, new List<FdoConfig> { cfg }));
-            Assert.Equal(FdoConfig.ResultadoDeMedicion.MedicionCompleta, cfg.Resultado);
-            Assert.Equal(FdoConfig.EstadoDeMedicion.Transmitido, cfg.Estado);
+            Assert.Equal(FdoConfig.ResultadoDeMedicion.Ok, cfg.Resultado);
+            Assert.Equal(FdoConfig.EstadoDeMedicion.Terminado, cfg.Estado);
             Assert.Contains(FdoConfig.EstadoDeMedicion.Midiendo, states);
             Assert.Contains(FdoConfig.EstadoDeMedicion.Transmitiendo, states);
             Assert.Equal(6000, cfg.CantidadDeMuestrasTransmitidas);
@@ -111,18 +111,18 @@ public class VspServiceTests
                 cap(4, FdoConfig.TipoDeVariable.Envolvente, 24000f, 1024),
             };
             Assert.False(Run(vsp, cfg));
-            var ok = FdoConfig.ResultadoDeMedicion.MedicionCompleta;
+            var ok = FdoConfig.ResultadoDeMedicion.Ok;
             Assert.Equal(new[]
             {
                 ok,
-                FdoConfig.ResultadoDeMedicion.ErrorDeCanalNoDefinido,
-                FdoConfig.ResultadoDeMedicion.ErrorDeCanalDeshabilitado,
-                FdoConfig.ResultadoDeMedicion.ErrorDeTipoDeSensor,
-                FdoConfig.ResultadoDeMedicion.ErrorDeDisponibilidadDeVariable,
-                FdoConfig.ResultadoDeMedicion.ErrorDeDisponibilidadDeFrecuencia,
-                FdoConfig.ResultadoDeMedicion.ErrorDeMemoriaInsuficiente,
+                FdoConfig.ResultadoDeMedicion.CfgChnError,
+                FdoConfig.ResultadoDeMedicion.VspChnDisable,
+                FdoConfig.ResultadoDeMedicion.VspSnsError,
+                FdoConfig.ResultadoDeMedicion.CfgVarError,
+                FdoConfig.ResultadoDeMedicion.CfgFsError,
+                FdoConfig.ResultadoDeMedicion.CfgMemError,
                 ok, ok, ok,
-                FdoConfig.ResultadoDeMedicion.ErrorDeDisponibilidadDeCanal,
+                FdoConfig.ResultadoDeMedicion.CfgChnNotAvailable,
             }, cfg.Select(c => c.Resultado).ToArray());
             Assert.All(cfg, c => Assert.Equal(FdoConfig.EstadoDeMedicion.Terminado, c.Estado));
             Assert.Null(cfg[1].Muestras);
@@ -130,7 +130,7 @@ public class VspServiceTests
             // A signal past the range overflows.
             var big = cap(1, FdoConfig.TipoDeVariable.Desplazamiento, 24000f, 2400);
             Assert.False(Run(vsp, new List<FdoConfig> { big }));
-            Assert.Equal(FdoConfig.ResultadoDeMedicion.ErrorDeRango, big.Resultado);
+            Assert.Equal(FdoConfig.ResultadoDeMedicion.OverFlow, big.Resultado);
         }
         dev.Stop();
     }
@@ -151,8 +151,8 @@ public class VspServiceTests
                 vsp.PFdoCfg = new List<FdoConfig> { cfg };
                 vsp.PFdoStop();
             }));
-            Assert.Equal(FdoConfig.ResultadoDeMedicion.Cancelado, cfg.Resultado);
-            Assert.Equal(FdoConfig.ResultadoDeMedicion.ErrorDeInicio, second.Resultado);
+            Assert.Equal(FdoConfig.ResultadoDeMedicion.MeasureCancel, cfg.Resultado);
+            Assert.Equal(FdoConfig.ResultadoDeMedicion.PFdoStartError, second.Resultado);
             Assert.Null(cfg.Muestras);
         }
         dev.Stop();
@@ -166,18 +166,18 @@ public class VspServiceTests
         {
             var lost = new ManualResetEventSlim();
             var told = new ManualResetEventSlim();
-            vsp.OnConnectionStatusChange += s => { if (s == VspService.CxStatus.Disconnected) lost.Set(); };
+            vsp.OnConnectionStatusChange += s => { if (s == VspService.CxStatus.Desconectado) lost.Set(); };
             // The readers of the variables hear of the loss too, and see it in ConnectionStatus.
-            vsp.OnVariablesUpdated += () => { if (vsp.ConnectionStatus == VspService.CxStatus.Disconnected) told.Set(); };
+            vsp.OnVariablesUpdated += () => { if (vsp.ConnectionStatus == VspService.CxStatus.Desconectado) told.Set(); };
             dev.Stop();
             Assert.True(lost.Wait(10000));
             Assert.True(told.Wait(10000));
-            Assert.NotEqual(VspService.CxStatus.Connected, vsp.ConnectionStatus);
+            Assert.NotEqual(VspService.CxStatus.Conectado, vsp.ConnectionStatus);
 
             // A capture without a connection says so.
             var cfg = new FdoConfig { Canal = 1, Variable = FdoConfig.TipoDeVariable.Aceleracion, FrecuenciaDeMuestreo = 24000f, CantidadDeMuestras = 100 };
             Assert.False(Run(vsp, new List<FdoConfig> { cfg }));
-            Assert.Equal(FdoConfig.ResultadoDeMedicion.ErrorDeInstrumentacion, cfg.Resultado);
+            Assert.Equal(FdoConfig.ResultadoDeMedicion.VspDesconectado, cfg.Resultado);
         }
     }
 }

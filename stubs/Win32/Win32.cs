@@ -1,5 +1,5 @@
 // Stand-in for the Windows API (kernel32 events, waits, waitable timers, critical sections,
-// threads; ws2_32 sockets; the C++ new/delete) that VspService calls through Module1. Windows
+// threads; ws2_32 sockets; the C++ new/delete) that VspService calls through this class. Windows
 // DLLs are not to be had here, so each call is done for real with .NET primitives; handles are
 // GCHandles to the .NET objects. Only the members VspService calls are here.
 using System;
@@ -27,7 +27,7 @@ public unsafe struct sockaddr_in
 
 public unsafe delegate uint LPTHREAD_START_ROUTINE(void* lpParameter);
 
-public static unsafe class Module1
+public static unsafe class Win32
 {
     public const uint INFINITE = 0xFFFFFFFF;
     public const uint WAIT_OBJECT_0 = 0;

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.Runtime.InteropServices;
 
 namespace Dalnolix.Melrerix.Service
 {
@@ -15,7 +14,7 @@ namespace Dalnolix.Melrerix.Service
         public delegate void PFdoStatusUpdatedHandler();
         public event PFdoStatusUpdatedHandler OnPFdoStatusUpdated;
 
-        public delegate void PFdoFinishedHandler([MarshalAs(UnmanagedType.U1)] bool Cancel);
+        public delegate void PFdoFinishedHandler(bool Cancel);
         public event PFdoFinishedHandler OnPFdoFinished;
 
         public enum CxStatus
@@ -24,9 +23,6 @@ namespace Dalnolix.Melrerix.Service
             Conectado,
             Conectando,
             Desconectando,
-            Connected = Conectado,
-            Connecting = Conectando,
-            Disconnected = Desconectado,
         }
 
 
@@ -35,12 +31,10 @@ namespace Dalnolix.Melrerix.Service
         public enum TipoDeSensor
         {
             None,
-            Acerenometro,
+            Acelerometro,
             Velocimetro,
             Proximidad,
             Otro,
-            Deshabilitado = None,
-            Acelerometro = Acerenometro,
         }
 
         public enum TipoDeVariable
@@ -55,10 +49,6 @@ namespace Dalnolix.Melrerix.Service
             VarRms,
             VarPap,
             VarMed,
-            Aceleracion = Acl,
-            Velocidad = Vel,
-            Desplazamiento = Des,
-            Envolvente = Env,
         }
 
         /// <summary>
@@ -105,50 +95,50 @@ namespace Dalnolix.Melrerix.Service
 
         unsafe private void FreeResources()
         {
-            Module1.DeleteCriticalSection(m_RwpLock);
-            Module1.DeleteCriticalSection(m_SckLock);
-            Module1.DeleteCriticalSection(m_VspLock);
+            Win32.DeleteCriticalSection(m_RwpLock);
+            Win32.DeleteCriticalSection(m_SckLock);
+            Win32.DeleteCriticalSection(m_VspLock);
 
-            Module1.delete(m_RwpLock);
-            Module1.delete(m_SckLock);
-            Module1.delete(m_VspLock);
+            Win32.delete(m_RwpLock);
+            Win32.delete(m_SckLock);
+            Win32.delete(m_VspLock);
 
-            Module1.CloseHandle(m_FdoStatusTimer);
-            Module1.CloseHandle(m_FdoStopEvent);
-            Module1.CloseHandle(m_FdoReadyEvent);
-            Module1.CloseHandle(m_FdoInitEvent);
-            Module1.CloseHandle(m_ReadTimer);
-            Module1.CloseHandle(m_ThreadReadyEvent);
-            Module1.CloseHandle(m_ThreadEndEvent);
+            Win32.CloseHandle(m_FdoStatusTimer);
+            Win32.CloseHandle(m_FdoStopEvent);
+            Win32.CloseHandle(m_FdoReadyEvent);
+            Win32.CloseHandle(m_FdoInitEvent);
+            Win32.CloseHandle(m_ReadTimer);
+            Win32.CloseHandle(m_ThreadReadyEvent);
+            Win32.CloseHandle(m_ThreadEndEvent);
 
-            Module1.delete(m_VspVars);
-            Module1.delete(m_VspK);
+            Win32.delete(m_VspVars);
+            Win32.delete(m_VspK);
         }
 
         unsafe public void Disconnect()
         {
-            Module1.EnterCriticalSection(m_VspLock);
+            Win32.EnterCriticalSection(m_VspLock);
 
             if (m_VspThreadHnd != null)
             {
-                Module1.EnterCriticalSection(m_SckLock);
+                Win32.EnterCriticalSection(m_SckLock);
 
                 // The end event is signalled before the socket is closed, so the read thread sees
                 // the stop request once its socket call fails.
-                Module1.SetEvent(m_ThreadEndEvent);
+                Win32.SetEvent(m_ThreadEndEvent);
 
                 UInt32 sock = m_VspSocket;
                 if (sock != UInt32.MaxValue)
                 {
-                    Module1.closesocket(sock);
+                    Win32.closesocket(sock);
                     // UInt32.MaxValue marks "no socket", so a second Disconnect never closes the
                     // same handle twice.
                     m_VspSocket = UInt32.MaxValue;
                 }
 
-                Module1.LeaveCriticalSection(m_SckLock);
+                Win32.LeaveCriticalSection(m_SckLock);
             }
-            Module1.LeaveCriticalSection(m_VspLock);
+            Win32.LeaveCriticalSection(m_VspLock);
         }
 
         public CxStatus ConnectionStatus
@@ -171,7 +161,6 @@ namespace Dalnolix.Melrerix.Service
             return *(float*)m_VspK;
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe public bool GetVin(ref float Value)
         {
             // The byte at offset 0 is the valid flag for the float at offset 4. GetTrgRpm uses the
@@ -181,7 +170,6 @@ namespace Dalnolix.Melrerix.Service
             return *pData != 0;
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe public bool GetTrgRpm(ref float Value)
         {
             byte* pData = (byte*)m_VspVars;
@@ -207,7 +195,6 @@ namespace Dalnolix.Melrerix.Service
             return (TipoDeSensor)(*(int*)(pData + 16 + ChnIdx * 4));
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe public bool GetChnReady(int ChnIdx)
         {
             if ((uint)ChnIdx >= 8)
@@ -219,7 +206,6 @@ namespace Dalnolix.Melrerix.Service
             return *(pData + 48 + ChnIdx) != 0;
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe public bool GetChnBias(ref float Value, int ChnIdx)
         {
             if ((uint)ChnIdx >= 8)
@@ -233,7 +219,6 @@ namespace Dalnolix.Melrerix.Service
             return *(pData + 56 + ChnIdx) != 0;
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe public bool GetVariable(ref float Value, int ChnIdx, TipoDeVariable VarIdx)
         {
             // Both bounds are fixed, at 8 channels and 10 variables, not m_VspChnCount. The uint
@@ -265,54 +250,51 @@ namespace Dalnolix.Melrerix.Service
         }
 
 
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe public bool PFdoStart()
         {
             //Si el hilo de control progfdo no esta libre (listo), no se puede iniciar el progfdo.
-            if (Module1.WaitForSingleObject(m_FdoReadyEvent, 0) != 0)
+            if (Win32.WaitForSingleObject(m_FdoReadyEvent, 0) != Win32.WAIT_OBJECT_0)
             {
                 foreach (var it in m_PFdoCfg)
                 {
-                    it.m_Resultado = 1;
-                    it.m_Estado = 3;
+                    it.m_Resultado = (int)Entities.FdoConfig.ResultadoDeMedicion.PFdoStartError;
+                    it.m_Estado = (int)Entities.FdoConfig.EstadoDeMedicion.Terminado;
                 }
                 return false;
             }
 
             foreach (var it in m_PFdoCfg)
-                it.m_Estado = 1;
+                it.m_Estado = (int)Entities.FdoConfig.EstadoDeMedicion.Midiendo;
 
             // The stop event is cleared before the run is released, so a PFdoStop left over from
             // an earlier run cannot cancel this one.
-            Module1.ResetEvent(m_FdoStopEvent);
-            Module1.SetEvent(m_FdoInitEvent);
+            Win32.ResetEvent(m_FdoStopEvent);
+            Win32.SetEvent(m_FdoInitEvent);
 
             return true;
         }
 
         unsafe public void PFdoStop()
         {
-            Module1.SetEvent(m_FdoStopEvent);
+            Win32.SetEvent(m_FdoStopEvent);
         }
 
 
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe private bool RWPRead(UInt32 direccion, UInt16 cantidad, void* datos)
         {
-            Module1.EnterCriticalSection(m_RwpLock);
+            Win32.EnterCriticalSection(m_RwpLock);
             // RWPReadLock and RWPWriteLock expect m_RwpLock to be held, so bus reads and writes
             // never interleave.
             bool ret = RWPReadLock(direccion, cantidad, datos);
-            Module1.LeaveCriticalSection(m_RwpLock);
+            Win32.LeaveCriticalSection(m_RwpLock);
             return ret;
         }
 
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe private bool RWPWrite(UInt32 direccion, UInt16 cantidad, void* datos)
         {
-            Module1.EnterCriticalSection(m_RwpLock);
+            Win32.EnterCriticalSection(m_RwpLock);
             bool ret = RWPWriteLock(direccion, cantidad, datos);
-            Module1.LeaveCriticalSection(m_RwpLock);
+            Win32.LeaveCriticalSection(m_RwpLock);
             return ret;
         }
 
@@ -320,12 +302,12 @@ namespace Dalnolix.Melrerix.Service
         {
             foreach (var it in m_PFdoCfg)
             {
-                // Entries already in state 3 keep their first result. The status event still fires
+                // Entries already Terminado keep their first result. The status event still fires
                 // even when nothing changed.
-                if (it.m_Estado != 3)
+                if (it.m_Estado != (int)Entities.FdoConfig.EstadoDeMedicion.Terminado)
                 {
                     it.m_Resultado = Value;
-                    it.m_Estado = 3;
+                    it.m_Estado = (int)Entities.FdoConfig.EstadoDeMedicion.Terminado;
                 }
 
             }
@@ -339,19 +321,19 @@ namespace Dalnolix.Melrerix.Service
 
         unsafe internal void VspThreadMotor()
         {
-            Module1.SetThreadPriority(Module1.GetCurrentThread(), THREAD_PRIORITY_TIME_CRITICAL);
+            Win32.SetThreadPriority(Win32.GetCurrentThread(), THREAD_PRIORITY_TIME_CRITICAL);
 
-            Module1.SetEvent(m_ThreadReadyEvent);
+            Win32.SetEvent(m_ThreadReadyEvent);
 
             do
             {
                 // VspMotor runs at least once, even if the end event is already set. After that it
                 // runs about once per second until Disconnect signals the event.
                 VspMotor();
-            } while (Module1.WaitForSingleObject(m_ThreadEndEvent, 1000) != 0);
+            } while (Win32.WaitForSingleObject(m_ThreadEndEvent, 1000) != Win32.WAIT_OBJECT_0);
         }
 
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
+        protected virtual void Dispose(bool disposing)
         {
             if (disposing)
                 ReleaseResources();
@@ -363,6 +345,6 @@ namespace Dalnolix.Melrerix.Service
             GC.SuppressFinalize(this);
         }
         internal static VspService m_ThreadParameter = null;
-        internal static unsafe _RTL_CRITICAL_SECTION* m_ThreadLock = (_RTL_CRITICAL_SECTION*)0x0;
+        internal static unsafe _RTL_CRITICAL_SECTION* m_ThreadLock = null;
     }
 }

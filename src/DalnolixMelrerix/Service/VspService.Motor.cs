@@ -1,5 +1,4 @@
 using System;
-using System.Runtime.InteropServices;
 
 namespace Dalnolix.Melrerix.Service
 {
@@ -39,21 +38,21 @@ namespace Dalnolix.Melrerix.Service
 
         unsafe public VspService()
         {
-            m_ThreadReadyEvent = Module1.CreateEventW(null, 0, 0, null);
-            m_ThreadEndEvent = Module1.CreateEventW(null, 1, 0, null);
-            m_FdoInitEvent = Module1.CreateEventW(null, 0, 0, null);
-            m_FdoReadyEvent = Module1.CreateEventW(null, 1, 0, null);
-            m_FdoStopEvent = Module1.CreateEventW(null, 1, 0, null);
-            m_ReadTimer = Module1.CreateWaitableTimerW(null, 1, null);
-            m_FdoStatusTimer = Module1.CreateWaitableTimerW(null, 0, null);
+            m_ThreadReadyEvent = Win32.CreateEventW(null, 0, 0, null);
+            m_ThreadEndEvent = Win32.CreateEventW(null, 1, 0, null);
+            m_FdoInitEvent = Win32.CreateEventW(null, 0, 0, null);
+            m_FdoReadyEvent = Win32.CreateEventW(null, 1, 0, null);
+            m_FdoStopEvent = Win32.CreateEventW(null, 1, 0, null);
+            m_ReadTimer = Win32.CreateWaitableTimerW(null, 1, null);
+            m_FdoStatusTimer = Win32.CreateWaitableTimerW(null, 0, null);
 
             m_VspLock = NewCriticalSection();
             m_SckLock = NewCriticalSection();
             m_RwpLock = NewCriticalSection();
 
-            m_VspK = (StrVspFdoK*)Module1.@new((ulong)sizeof(StrVspFdoK));
+            m_VspK = (StrVspFdoK*)Win32.@new((ulong)sizeof(StrVspFdoK));
             *m_VspK = default(StrVspFdoK);
-            m_VspVars = (StrVspVariables*)Module1.@new((ulong)sizeof(StrVspVariables));
+            m_VspVars = (StrVspVariables*)Win32.@new((ulong)sizeof(StrVspVariables));
             *m_VspVars = default(StrVspVariables);
 
             m_VspSocket = UInt32.MaxValue;
@@ -73,8 +72,8 @@ namespace Dalnolix.Melrerix.Service
 
         unsafe private static _RTL_CRITICAL_SECTION* NewCriticalSection()
         {
-            var cs = (_RTL_CRITICAL_SECTION*)Module1.@new((ulong)sizeof(_RTL_CRITICAL_SECTION));
-            Module1.InitializeCriticalSection(cs);
+            var cs = (_RTL_CRITICAL_SECTION*)Win32.@new((ulong)sizeof(_RTL_CRITICAL_SECTION));
+            Win32.InitializeCriticalSection(cs);
             return cs;
         }
 
@@ -82,11 +81,10 @@ namespace Dalnolix.Melrerix.Service
         /// Starts the socket library and the lock that hands each new thread its service. Run once
         /// before any analyser connects.
         /// </summary>
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe public static bool Init()
         {
             byte* wsaData = stackalloc byte[512];
-            if (Module1.WSAStartup(0x0202, wsaData) != 0)
+            if (Win32.WSAStartup(0x0202, wsaData) != 0)
                 return false;
             if (m_ThreadLock == null)
                 m_ThreadLock = NewCriticalSection();
@@ -99,32 +97,32 @@ namespace Dalnolix.Melrerix.Service
         /// </summary>
         unsafe public void Connect(UInt32 Ip)
         {
-            Module1.EnterCriticalSection(m_VspLock);
+            Win32.EnterCriticalSection(m_VspLock);
 
             if (m_VspThreadHnd != null)
             {
                 Disconnect();
-                Module1.WaitForSingleObject(m_VspThreadHnd, Module1.INFINITE);
-                Module1.WaitForSingleObject(m_FdoThreadHnd, Module1.INFINITE);
-                Module1.CloseHandle(m_VspThreadHnd);
-                Module1.CloseHandle(m_FdoThreadHnd);
+                Win32.WaitForSingleObject(m_VspThreadHnd, Win32.INFINITE);
+                Win32.WaitForSingleObject(m_FdoThreadHnd, Win32.INFINITE);
+                Win32.CloseHandle(m_VspThreadHnd);
+                Win32.CloseHandle(m_FdoThreadHnd);
             }
 
             m_IP = Ip;
-            Module1.ResetEvent(m_ThreadEndEvent);
+            Win32.ResetEvent(m_ThreadEndEvent);
 
-            Module1.EnterCriticalSection(m_ThreadLock);
+            Win32.EnterCriticalSection(m_ThreadLock);
             System.Threading.Interlocked.Add(ref m_Users, 2);
             m_ThreadParameter = this;
-            m_VspThreadHnd = Module1.CreateThread(null, 0, VspThreadStart, null, 0, null);
-            Module1.WaitForSingleObject(m_ThreadReadyEvent, Module1.INFINITE);
+            m_VspThreadHnd = Win32.CreateThread(null, 0, VspThreadStart, null, 0, null);
+            Win32.WaitForSingleObject(m_ThreadReadyEvent, Win32.INFINITE);
             m_ThreadParameter = this;
-            m_FdoThreadHnd = Module1.CreateThread(null, 0, FdoThreadStart, null, 0, null);
-            Module1.WaitForSingleObject(m_ThreadReadyEvent, Module1.INFINITE);
+            m_FdoThreadHnd = Win32.CreateThread(null, 0, FdoThreadStart, null, 0, null);
+            Win32.WaitForSingleObject(m_ThreadReadyEvent, Win32.INFINITE);
             m_ThreadParameter = null;
-            Module1.LeaveCriticalSection(m_ThreadLock);
+            Win32.LeaveCriticalSection(m_ThreadLock);
 
-            Module1.LeaveCriticalSection(m_VspLock);
+            Win32.LeaveCriticalSection(m_VspLock);
         }
 
         unsafe private static uint VspThreadStart(void* lpParameter)
@@ -155,13 +153,13 @@ namespace Dalnolix.Melrerix.Service
 
         unsafe private void CloseSocket()
         {
-            Module1.EnterCriticalSection(m_SckLock);
+            Win32.EnterCriticalSection(m_SckLock);
             if (m_VspSocket != UInt32.MaxValue)
             {
-                Module1.closesocket(m_VspSocket);
+                Win32.closesocket(m_VspSocket);
                 m_VspSocket = UInt32.MaxValue;
             }
-            Module1.LeaveCriticalSection(m_SckLock);
+            Win32.LeaveCriticalSection(m_SckLock);
         }
 
         /// <summary>
@@ -172,34 +170,34 @@ namespace Dalnolix.Melrerix.Service
         {
             if (m_ConnectionStatus != CxStatus.Conectado)
             {
-                if (Module1.WaitForSingleObject(m_ThreadEndEvent, 0) == Module1.WAIT_OBJECT_0)
+                if (Win32.WaitForSingleObject(m_ThreadEndEvent, 0) == Win32.WAIT_OBJECT_0)
                     return;
 
                 SetConnectionStatus(CxStatus.Conectando);
 
-                uint sock = Module1.socket(Module1.AF_INET, Module1.SOCK_STREAM, Module1.IPPROTO_TCP);
+                uint sock = Win32.socket(Win32.AF_INET, Win32.SOCK_STREAM, Win32.IPPROTO_TCP);
                 sockaddr_in addr = default(sockaddr_in);
-                addr.sin_family = Module1.AF_INET;
-                addr.sin_port = Module1.htons(VSP_PORT);
+                addr.sin_family = Win32.AF_INET;
+                addr.sin_port = Win32.htons(VSP_PORT);
                 addr.sin_addr = m_IP;
                 int timeout = RECV_TIMEOUT;
-                if (sock == Module1.INVALID_SOCKET ||
-                    Module1.setsockopt(sock, Module1.SOL_SOCKET, Module1.SO_RCVTIMEO, (byte*)&timeout, sizeof(int)) != 0 ||
-                    Module1.connect(sock, &addr, sizeof(sockaddr_in)) != 0)
+                if (sock == Win32.INVALID_SOCKET ||
+                    Win32.setsockopt(sock, Win32.SOL_SOCKET, Win32.SO_RCVTIMEO, (byte*)&timeout, sizeof(int)) != 0 ||
+                    Win32.connect(sock, &addr, sizeof(sockaddr_in)) != 0)
                 {
-                    if (sock != Module1.INVALID_SOCKET)
-                        Module1.closesocket(sock);
+                    if (sock != Win32.INVALID_SOCKET)
+                        Win32.closesocket(sock);
                     SetConnectionStatus(CxStatus.Desconectado);
                     return;
                 }
 
-                Module1.EnterCriticalSection(m_SckLock);
-                bool ending = Module1.WaitForSingleObject(m_ThreadEndEvent, 0) == Module1.WAIT_OBJECT_0;
+                Win32.EnterCriticalSection(m_SckLock);
+                bool ending = Win32.WaitForSingleObject(m_ThreadEndEvent, 0) == Win32.WAIT_OBJECT_0;
                 if (ending)
-                    Module1.closesocket(sock);
+                    Win32.closesocket(sock);
                 else
                     m_VspSocket = sock;
-                Module1.LeaveCriticalSection(m_SckLock);
+                Win32.LeaveCriticalSection(m_SckLock);
                 if (ending)
                 {
                     SetConnectionStatus(CxStatus.Desconectado);
@@ -234,7 +232,7 @@ namespace Dalnolix.Melrerix.Service
         {
             while (count > 0)
             {
-                int n = Module1.send(sock, data, count, 0);
+                int n = Win32.send(sock, data, count, 0);
                 if (n <= 0)
                     return false;
                 data += n;
@@ -247,7 +245,7 @@ namespace Dalnolix.Melrerix.Service
         {
             while (count > 0)
             {
-                int n = Module1.recv(sock, data, count, 0);
+                int n = Win32.recv(sock, data, count, 0);
                 if (n <= 0)
                     return false;
                 data += n;
@@ -257,7 +255,6 @@ namespace Dalnolix.Melrerix.Service
         }
 
         /// <summary>Reads cantidad bytes at direccion into datos. m_RwpLock is held.</summary>
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe private bool RWPReadLock(UInt32 direccion, UInt16 cantidad, void* datos)
         {
             uint sock = m_VspSocket;
@@ -272,7 +269,6 @@ namespace Dalnolix.Melrerix.Service
         }
 
         /// <summary>Writes cantidad bytes of datos at direccion. m_RwpLock is held.</summary>
-        [return: MarshalAs(UnmanagedType.U1)]
         unsafe private bool RWPWriteLock(UInt32 direccion, UInt16 cantidad, void* datos)
         {
             uint sock = m_VspSocket;
@@ -297,16 +293,16 @@ namespace Dalnolix.Melrerix.Service
             wait[1] = m_FdoInitEvent;
 
             // Ready for PFdoStart before Connect returns.
-            Module1.SetEvent(m_FdoReadyEvent);
-            Module1.SetEvent(m_ThreadReadyEvent);
-            while (Module1.WaitForMultipleObjects(2, wait, 0, Module1.INFINITE) == 1)
+            Win32.SetEvent(m_FdoReadyEvent);
+            Win32.SetEvent(m_ThreadReadyEvent);
+            while (Win32.WaitForMultipleObjects(2, wait, 0, Win32.INFINITE) == 1)
             {
                 bool cancel = VspFdo();
-                Module1.SetEvent(m_FdoReadyEvent);
+                Win32.SetEvent(m_FdoReadyEvent);
                 if (OnPFdoFinished != null)
                     OnPFdoFinished(cancel);
             }
-            Module1.ResetEvent(m_FdoReadyEvent);
+            Win32.ResetEvent(m_FdoReadyEvent);
         }
 
         private static bool FsValida(float fs)
@@ -323,7 +319,7 @@ namespace Dalnolix.Melrerix.Service
         /// </summary>
         unsafe private bool VspFdo()
         {
-            Module1.ResetEvent(m_FdoReadyEvent);
+            Win32.ResetEvent(m_FdoReadyEvent);
             var cfg = m_PFdoCfg;
             var runs = new System.Collections.Generic.List<Entities.FdoConfig>();
             int samples = 0;
@@ -341,16 +337,16 @@ namespace Dalnolix.Melrerix.Service
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgChnError;
                 else if (GetChnTipoDeSensor(chn) == TipoDeSensor.None)
                     res = Entities.FdoConfig.ResultadoDeMedicion.VspChnDisable;
-                else if (GetChnTipoDeSensor(chn) != TipoDeSensor.Acerenometro)
+                else if (GetChnTipoDeSensor(chn) != TipoDeSensor.Acelerometro)
                     res = Entities.FdoConfig.ResultadoDeMedicion.VspSnsError;
                 else if (!GetChnReady(chn))
-                    res = Entities.FdoConfig.ResultadoDeMedicion.ChnNotready;
+                    res = Entities.FdoConfig.ResultadoDeMedicion.ChnNotReady;
                 else if (it.Variable < Entities.FdoConfig.TipoDeVariable.Aceleracion || it.Variable > Entities.FdoConfig.TipoDeVariable.Envolvente)
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgVarError;
                 else if (!FsValida(it.FrecuenciaDeMuestreo))
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgFsError;
                 else if (runs.Count >= FDO_MAX_CAPTURES)
-                    res = Entities.FdoConfig.ResultadoDeMedicion.CfgChnNotAvalable;
+                    res = Entities.FdoConfig.ResultadoDeMedicion.CfgChnNotAvailable;
                 else if (it.CantidadDeMuestras <= 0 || samples + it.CantidadDeMuestras > FDO_MAX_SAMPLES)
                     res = Entities.FdoConfig.ResultadoDeMedicion.CfgMemError;
 
@@ -381,7 +377,7 @@ namespace Dalnolix.Melrerix.Service
             }
             if (!RWPWrite(ADDR_FDO_CFG, (UInt16)(4 + runs.Count * 16), set))
             {
-                VspFdoSetResultado((int)Entities.FdoConfig.ResultadoDeMedicion.ComunicatioError);
+                VspFdoSetResultado((int)Entities.FdoConfig.ResultadoDeMedicion.CommunicationError);
                 return false;
             }
 
@@ -393,8 +389,8 @@ namespace Dalnolix.Melrerix.Service
                 timeOut += it.DuracionDeTransmision;
             timeOut = -(timeOut * 2 + 2000) * 10000;
             long period = -FDO_STATUS_PERIOD * 10000;
-            Module1.SetWaitableTimer(m_ReadTimer, &timeOut, 0, null, null, 0);
-            Module1.SetWaitableTimer(m_FdoStatusTimer, &period, FDO_STATUS_PERIOD, null, null, 0);
+            Win32.SetWaitableTimer(m_ReadTimer, &timeOut, 0, null, null, 0);
+            Win32.SetWaitableTimer(m_FdoStatusTimer, &period, FDO_STATUS_PERIOD, null, null, 0);
 
             try
             {
@@ -406,7 +402,7 @@ namespace Dalnolix.Melrerix.Service
                 int* status = stackalloc int[1 + FDO_MAX_CAPTURES];
                 while (true)
                 {
-                    uint w = Module1.WaitForMultipleObjects(4, wait, 0, Module1.INFINITE);
+                    uint w = Win32.WaitForMultipleObjects(4, wait, 0, Win32.INFINITE);
                     if (w == 0 || w == 1)
                     {
                         int abort = 0;
@@ -421,7 +417,7 @@ namespace Dalnolix.Melrerix.Service
                     }
                     if (!RWPRead(ADDR_FDO_STATUS, (UInt16)(4 + runs.Count * 4), status))
                     {
-                        VspFdoSetResultado((int)Entities.FdoConfig.ResultadoDeMedicion.ComunicatioError);
+                        VspFdoSetResultado((int)Entities.FdoConfig.ResultadoDeMedicion.CommunicationError);
                         return false;
                     }
                     for (int i = 0; i < runs.Count; i++)
@@ -436,7 +432,7 @@ namespace Dalnolix.Melrerix.Service
                     if (OnPFdoStatusUpdated != null)
                         OnPFdoStatusUpdated();
                 }
-                Module1.CancelWaitableTimer(m_FdoStatusTimer);
+                Win32.CancelWaitableTimer(m_FdoStatusTimer);
 
                 DateTime fecha = DateTime.Now;
                 for (int i = 0; i < runs.Count; i++)
@@ -448,13 +444,13 @@ namespace Dalnolix.Melrerix.Service
                     {
                         for (int n = 0; n < muestras.Length; n += FDO_CHUNK_SAMPLES)
                         {
-                            if (Module1.WaitForSingleObject(m_FdoStopEvent, 0) == Module1.WAIT_OBJECT_0 ||
-                                Module1.WaitForSingleObject(m_ThreadEndEvent, 0) == Module1.WAIT_OBJECT_0)
+                            if (Win32.WaitForSingleObject(m_FdoStopEvent, 0) == Win32.WAIT_OBJECT_0 ||
+                                Win32.WaitForSingleObject(m_ThreadEndEvent, 0) == Win32.WAIT_OBJECT_0)
                             {
                                 VspFdoSetResultado((int)Entities.FdoConfig.ResultadoDeMedicion.MeasureCancel);
                                 return true;
                             }
-                            if (Module1.WaitForSingleObject(m_ReadTimer, 0) == Module1.WAIT_OBJECT_0)
+                            if (Win32.WaitForSingleObject(m_ReadTimer, 0) == Win32.WAIT_OBJECT_0)
                             {
                                 VspFdoSetResultado((int)Entities.FdoConfig.ResultadoDeMedicion.MeasureTimeOut);
                                 return false;
@@ -462,7 +458,7 @@ namespace Dalnolix.Melrerix.Service
                             int count = Math.Min(FDO_CHUNK_SAMPLES, muestras.Length - n);
                             if (!RWPRead(ADDR_FDO_DATA * (uint)(i + 1) + (uint)(n * 3), (UInt16)(count * 3), pm + n))
                             {
-                                VspFdoSetResultado((int)Entities.FdoConfig.ResultadoDeMedicion.ComunicatioError);
+                                VspFdoSetResultado((int)Entities.FdoConfig.ResultadoDeMedicion.CommunicationError);
                                 return false;
                             }
                             it.m_CantidadDeMuestrasTransmitidas = n + count;
@@ -482,8 +478,8 @@ namespace Dalnolix.Melrerix.Service
             }
             finally
             {
-                Module1.CancelWaitableTimer(m_FdoStatusTimer);
-                Module1.CancelWaitableTimer(m_ReadTimer);
+                Win32.CancelWaitableTimer(m_FdoStatusTimer);
+                Win32.CancelWaitableTimer(m_ReadTimer);
             }
         }
     }

@@ -18,9 +18,7 @@ namespace Dalnolix.Melrerix.Entities
 			None,
 			Midiendo,
 			Transmitiendo,
-			Terminado,
-			Inicio = None,
-			Transmitido = Terminado
+			Terminado
 		}
 
 		public enum ResultadoDeMedicion
@@ -32,31 +30,15 @@ namespace Dalnolix.Melrerix.Entities
 			VspSnsError,
 			VspFsAdError,
 			CfgChnError,
-			CfgChnNotAvalable,
+			CfgChnNotAvailable,
 			CfgVarError,
 			CfgFsError,
 			CfgMemError,
-			ChnNotready,
-			ComunicatioError,
+			ChnNotReady,
+			CommunicationError,
 			MeasureTimeOut,
 			OverFlow,
-			MeasureCancel,
-			MedicionCompleta = Ok,
-			ErrorDeInicio = PFdoStartError,
-			ErrorDeInstrumentacion = VspDesconectado,
-			ErrorDeCanalDeshabilitado = VspChnDisable,
-			ErrorDeTipoDeSensor = VspSnsError,
-			ErrorDeFrecuenciaDeMuestreo = VspFsAdError,
-			ErrorDeCanalNoDefinido = CfgChnError,
-			ErrorDeDisponibilidadDeCanal = CfgChnNotAvalable,
-			ErrorDeDisponibilidadDeVariable = CfgVarError,
-			ErrorDeDisponibilidadDeFrecuencia = CfgFsError,
-			ErrorDeMemoriaInsuficiente = CfgMemError,
-			ErrorDeFallaDeSensor = ChnNotready,
-			ErrorDeCommunicacion = ComunicatioError,
-			ErrorDeTiempoDeMedicion = MeasureTimeOut,
-			ErrorDeRango = OverFlow,
-			Cancelado = MeasureCancel,
+			MeasureCancel
 		}
 
 		internal int m_Canal;
@@ -238,8 +220,7 @@ namespace Dalnolix.Melrerix.Entities
 			m_Muestras = null;
 			// Tick 0 is DateTime.MinValue, which marks that no measurement time has been recorded
 			// yet.
-			DateTime dateTime = new DateTime(0L);
-			m_FechaDeMedicion = dateTime;
+			m_FechaDeMedicion = new DateTime(0L);
 		}
 	}
 }
