@@ -513,8 +513,7 @@ Partial Public Class DEspectro
     Private m_EtiquetasEnable As Boolean = False
 
     ''' <summary>
-    ''' The labels report table is sized with a literal 100 + 1 rows, the extra one for titles, so
-    ''' changing this limit means changing that table too.
+    ''' The labels report table has one row more, for the titles.
     ''' </summary>
     Private Const ETIQUETAS_MAX_CANT As Integer = 100
 
@@ -586,7 +585,7 @@ Partial Public Class DEspectro
     Private m_RefCursorBnd As New Tabla(3, 4)
 
     'Tabla de referencia de las etiquetas
-    Private m_RefEtiquetas As New Tabla(100 + 1, 4) 'Agregar lugar para los títulos.
+    Private m_RefEtiquetas As New Tabla(ETIQUETAS_MAX_CANT + 1, 4) 'Agregar lugar para los títulos.
 
     'Tabla de referencia del selector
     Private m_RefSelector As New Tabla(3, 2)

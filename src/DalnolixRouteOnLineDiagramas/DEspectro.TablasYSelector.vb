@@ -1,12 +1,4 @@
-Imports System
 Imports System.Math
-Imports System.Drawing
-Imports System.Drawing.Drawing2D
-Imports System.Windows.Forms
-Imports System.Diagnostics.CodeAnalysis
-Imports System.ComponentModel
-Imports System.Runtime.InteropServices
-Imports Dalnolix.Route.OnLine
 
 Partial Public Class DEspectro
     Inherits UserControl

@@ -1,6 +1,4 @@
 Option Explicit On
-Imports System.Math
-Imports Dalnolix.Route.Utilidades.Geometria
 Partial Public Class DEspectro
     Inherits System.Windows.Forms.UserControl
 

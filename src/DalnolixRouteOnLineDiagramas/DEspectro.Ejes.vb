@@ -1,15 +1,3 @@
-Imports System.Math
-Imports System.Data.SqlClient
-Imports System.Resources
-Imports System.Data.Common
-Imports Dalnolix.Route.OnLine.Diagramas.UtilAD
-Imports Dalnolix.Route.OnLine.Diagramas.ErrColector
-Imports Dalnolix.Route.OnLine.Diagramas.Preferencias
-Imports Dalnolix.Route.Types
-Imports Dalnolix.Route.Datos
-Imports Dalnolix.Route.Ipc
-Imports Dalnolix.Route.Common
-
 Partial Public Class DEspectro
     Inherits System.Windows.Forms.UserControl
 
@@ -348,7 +336,7 @@ Partial Public Class DEspectro
         '-- Configuración del color y grosor de líneas
         Dim GraficoLapiz As New Pen(GetColorTrans(Preferencias.ColorRef, Imprimir), 0.2)
         '-- Determina los valores máximos y mínimos del espectro
-        Dim locValMax As Single = CURSOR_MAX_PICOS * Me.Height
+        Dim locValMax As Single = 10 * Me.Height
         Dim locValMin As Single = -10 * Me.Height
         '-- Dibuja el espectro con líneas verticales de frecuencia - amplitud
         Dim deltaF = m_RefFmax / (m_RefLineas.Length - 1)

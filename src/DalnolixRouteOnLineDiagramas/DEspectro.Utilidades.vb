@@ -507,7 +507,7 @@ Partial Public Class DEspectro
         'Busco el pico mas cercano
         Dim i As Integer = CInt(F * (m_Lineas.Length - 1) / m_Fmax)
 
-        Dim IV As Integer = CURSOR_MAX_ARM
+        Dim IV As Integer = 15
         ' The search runs over at most 15 bins on each side of the starting bin and never starts
         ' below index 2. Only a strictly greater value moves the choice, so ties keep the lowest
         ' index.
@@ -984,7 +984,7 @@ Partial Public Class DEspectro
             Dim Max As Integer
             ' \cellx takes the right edge of a cell as an absolute position. The title cell
             ' therefore extends to the full table width.
-            Max = CURSOR_MAX_PICOS * GetTotalWidth() + 200 * m_Col
+            Max = 10 * GetTotalWidth() + 200 * m_Col
             A = A & "\clbrdrt\brdrs \clbrdrl\brdrs \clbrdrb\brdrs \clbrdrr\brdrs \cellx" & Max.ToString
             A = A & "\pard\intbl\qc\b\cbpat1 " & m_Titulo & "  \b0\cell"
 
@@ -1001,7 +1001,7 @@ Partial Public Class DEspectro
                         If m_ColumnasVisibles(J) Then
                             ' E accumulates, so each \cellx is the right edge of its column
                             ' measured from the table's left edge.
-                            E = E + CURSOR_MAX_PICOS * GetColWidth(J) + 200
+                            E = E + 10 * GetColWidth(J) + 200
                             A = A & "\clbrdrt\brdrs \clbrdrl\brdrs \clbrdrb\brdrs \clbrdrr\brdrs \cellx" & E.ToString
 
                         End If

@@ -1,4 +1,3 @@
-Imports Dalnolix.Route.Equipos.Convertir
 Imports System.ComponentModel
 Imports System.Drawing.Drawing2D
 
@@ -428,12 +427,12 @@ Partial Public Class DEspectro
     ''' <summary>
     ''' Rounds 1.1 * |Value| up to the next 1-2-5 step, using strict comparisons. Example: 4 gives
     ''' 4.4 and then 5, 9.5 gives 10.45 and then 20, 1 gives 1.1 and then 2, and 0 gives 1e-6.
-    ''' Exponents run from -6 to CURSOR_MAX_PICOS, so anything of 5e10 or more returns 1e11.
+    ''' Exponents run from -6 to 10, so anything of 5e10 or more returns 1e11.
     ''' </summary>
     Private Function SetEscala125(ByVal Value As Single) As Single
         Dim M As Single = 1.1F * Math.Abs(Value)
 
-        For i As Int32 = -6 To CURSOR_MAX_PICOS
+        For i As Int32 = -6 To 10
             If M < 10 ^ i Then
                 Return 10 ^ i
             ElseIf M < 2 * (10 ^ i) Then

@@ -2408,8 +2408,7 @@ Public Class DFormaDeOnda
             CursorPen.DashStyle = Preferencias.EstiloCursorAux
             Try
                 Dim X As Single = m_CursorPerdX
-                ' The bound 49 equals CURSOR_MAX_PERD - 1, the last index of m_CursorPerdPosX.
-                For I As Integer = 0 To 49 'Cursor máximo
+                For I As Integer = 0 To CURSOR_MAX_PERD - 1 'Cursor máximo
                     Dim PX As Integer = W * (X - m_EjeXMin) / (m_EjeXMax - m_EjeXMin)
                     If PX >= 0 And PX <= W Then
                         g.DrawLine(CursorPen, PX, -H, PX, H)

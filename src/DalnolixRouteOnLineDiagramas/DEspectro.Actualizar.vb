@@ -1,7 +1,5 @@
 Option Explicit On
 Imports System.Math
-Imports System.Runtime.InteropServices
-Imports Dalnolix.Route.OnLine.Electricas.MedidasElectricas
 
 Partial Public Class DEspectro
     Inherits System.Windows.Forms.UserControl
@@ -346,8 +344,8 @@ Partial Public Class DEspectro
         If m_CursorDibujado Then
             ' A strip 3 pixels wide centred on the cursor, over the full plot height.
             Me.Invalidate(New Rectangle(m_CursorPosX - 1, m_Ymin, 3, Alto))
-            Me.Invalidate(New Rectangle(m_CursorValorX - 5, m_CursorValorY - 5, CURSOR_MAX_PICOS, CURSOR_MAX_PICOS))
-            Me.Invalidate(New Rectangle(m_CursorValorRefX - 5, m_CursorValorRefY - 5, CURSOR_MAX_PICOS, CURSOR_MAX_PICOS))
+            Me.Invalidate(New Rectangle(m_CursorValorX - 5, m_CursorValorY - 5, 10, 10))
+            Me.Invalidate(New Rectangle(m_CursorValorRefX - 5, m_CursorValorRefY - 5, 10, 10))
         End If
         ' A non-empty invalid region makes sure Update below runs a paint even when nothing else
         ' was invalidated.
@@ -364,8 +362,8 @@ Partial Public Class DEspectro
         If m_RefEtiquetas.Visible Then Me.Invalidate(m_RefEtiquetas.Rec)
         If m_CursorDibujado Then
             Me.Invalidate(New Rectangle(m_CursorPosX - 1, m_Ymin, 3, Alto))
-            Me.Invalidate(New Rectangle(m_CursorValorX - 5, m_CursorValorY - 5, CURSOR_MAX_PICOS, CURSOR_MAX_PICOS))
-            Me.Invalidate(New Rectangle(m_CursorValorRefX - 5, m_CursorValorRefY - 5, CURSOR_MAX_PICOS, CURSOR_MAX_PICOS))
+            Me.Invalidate(New Rectangle(m_CursorValorX - 5, m_CursorValorY - 5, 10, 10))
+            Me.Invalidate(New Rectangle(m_CursorValorRefX - 5, m_CursorValorRefY - 5, 10, 10))
         End If
         Me.Update()
     End Sub
@@ -382,7 +380,7 @@ Partial Public Class DEspectro
         If m_CursorArmDibujado Then
             For i As Integer = 0 To 14
                 Me.Invalidate(New Rectangle(m_CursorArmPosX(i) - 1, m_Ymin, 3, Alto))
-                Me.Invalidate(New Rectangle(m_CursorArmValorX(i) - 5, m_CursorArmValorY(i) - 5, CURSOR_MAX_PICOS, CURSOR_MAX_PICOS))
+                Me.Invalidate(New Rectangle(m_CursorArmValorX(i) - 5, m_CursorArmValorY(i) - 5, 10, 10))
             Next
         End If
         Me.Invalidate(New Rectangle(0, 0, 1, 1))
@@ -397,7 +395,7 @@ Partial Public Class DEspectro
         If m_CursorArmDibujado Then
             For i As Integer = 0 To 14
                 Me.Invalidate(New Rectangle(m_CursorArmPosX(i) - 1, m_Ymin, 3, Alto))
-                Me.Invalidate(New Rectangle(m_CursorArmValorX(i) - 5, m_CursorArmValorY(i) - 5, CURSOR_MAX_PICOS, CURSOR_MAX_PICOS))
+                Me.Invalidate(New Rectangle(m_CursorArmValorX(i) - 5, m_CursorArmValorY(i) - 5, 10, 10))
             Next
         End If
         Me.Update()
@@ -417,8 +415,8 @@ Partial Public Class DEspectro
             For i As Integer = 0 To 5
                 Me.Invalidate(New Rectangle(m_CursorBandasPosSupX(i) - 1, m_Ymin, 3, Alto))
                 Me.Invalidate(New Rectangle(m_CursorBandasPosInfX(i) - 1, m_Ymin, 3, Alto))
-                Me.Invalidate(New Rectangle(m_CursorBandasValorSupX(i) - 5, m_CursorBandasValorSupY(i) - 5, CURSOR_MAX_PICOS, CURSOR_MAX_PICOS))
-                Me.Invalidate(New Rectangle(m_CursorBandasValorInfX(i) - 5, m_CursorBandasValorInfY(i) - 5, CURSOR_MAX_PICOS, CURSOR_MAX_PICOS))
+                Me.Invalidate(New Rectangle(m_CursorBandasValorSupX(i) - 5, m_CursorBandasValorSupY(i) - 5, 10, 10))
+                Me.Invalidate(New Rectangle(m_CursorBandasValorInfX(i) - 5, m_CursorBandasValorInfY(i) - 5, 10, 10))
             Next
         End If
         Me.Invalidate(New Rectangle(0, 0, 1, 1))
@@ -434,8 +432,8 @@ Partial Public Class DEspectro
             For i As Integer = 0 To 5
                 Me.Invalidate(New Rectangle(m_CursorBandasPosSupX(i) - 1, m_Ymin, 3, Alto))
                 Me.Invalidate(New Rectangle(m_CursorBandasPosInfX(i) - 1, m_Ymin, 3, Alto))
-                Me.Invalidate(New Rectangle(m_CursorBandasValorSupX(i) - 5, m_CursorBandasValorSupY(i) - 5, CURSOR_MAX_PICOS, CURSOR_MAX_PICOS))
-                Me.Invalidate(New Rectangle(m_CursorBandasValorInfX(i) - 5, m_CursorBandasValorInfY(i) - 5, CURSOR_MAX_PICOS, CURSOR_MAX_PICOS))
+                Me.Invalidate(New Rectangle(m_CursorBandasValorSupX(i) - 5, m_CursorBandasValorSupY(i) - 5, 10, 10))
+                Me.Invalidate(New Rectangle(m_CursorBandasValorInfX(i) - 5, m_CursorBandasValorInfY(i) - 5, 10, 10))
             Next
         End If
         Me.Update()

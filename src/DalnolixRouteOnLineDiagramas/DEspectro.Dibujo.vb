@@ -62,7 +62,7 @@ Partial Public Class DEspectro
 
         ' Clamp to ten control heights above and below the axis, so huge amplitudes or a tiny axis
         ' maximum still give bounded coordinates.
-        MaxDibujo = CURSOR_MAX_PICOS * Me.Height
+        MaxDibujo = 10 * Me.Height
         MinDibujo = -10 * Me.Height
 
         ' Frequency spacing between adjacent lines. Example: m_Fmax 1000 with 401 lines gives 2.5
