@@ -3,7 +3,7 @@ Imports System.Runtime.InteropServices
 Imports Dalnolix.VCR
 Imports Dalnolix.VCR.Entities
 
-''' <summary>Route files for the tests of 001 and 002.</summary>
+''' <summary>Route files for the tests of the route-file service and the program.</summary>
 Public Module RouteFiles
 
     ''' <summary>One route, one machine, a measured point with a spectrum, and an unmeasured point.</summary>

@@ -28,7 +28,7 @@ Public Class FormRuta
 #End Region
 
 #Region " Propiedades "
-    Public ReadOnly Property SeletedRutaIndex As Integer
+    Public ReadOnly Property SelectedRutaIndex As Integer
         Get
             ' The items are the file's own Ruta objects, so the lookup gives their position in
             ' Rutas.

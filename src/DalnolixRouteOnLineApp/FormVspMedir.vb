@@ -111,7 +111,7 @@ Partial Public Class FormVspMedir
         ''' completed. Anything else leaves the existing AnalisisData untouched. The whole capture
         ''' is shared, so every analysis in Anls reads from the same Pfo.Muestras.
         ''' </summary>
-        Public Sub GuardarMedidion()
+        Public Sub GuardarMedicion()
             If Medir AndAlso Pfo.Estado = FdoConfig.EstadoDeMedicion.Terminado AndAlso Pfo.Resultado = FdoConfig.ResultadoDeMedicion.Ok Then
                 For Each AnlData As AnalisisData In Anls
                     If AnlData.Anl.Tipo = Analisis.ETipoDeAnalisis.FormaDeOnda Then
@@ -168,7 +168,7 @@ Partial Public Class FormVspMedir
         Private m_SensorReady As Boolean = False
         Private m_SensorToolTipText As String
         Private m_SensorToolTipTittle As String
-        Private m_FrecuenciaDeMuetreoMaxima As Single = 0.0F
+        Private m_FrecuenciaDeMuestreoMaxima As Single = 0.0F
         ''' <summary>
         ''' -1 means no reading. The setters show "----" for any negative value.
         ''' </summary>
@@ -310,12 +310,12 @@ Partial Public Class FormVspMedir
             End Get
         End Property
 
-        Public Property FrecuenciaDeMuetreoMaxima() As Single
+        Public Property FrecuenciaDeMuestreoMaxima() As Single
             Get
-                Return m_FrecuenciaDeMuetreoMaxima
+                Return m_FrecuenciaDeMuestreoMaxima
             End Get
             Set(ByVal value As Single)
-                m_FrecuenciaDeMuetreoMaxima = value
+                m_FrecuenciaDeMuestreoMaxima = value
             End Set
         End Property
 
@@ -768,9 +768,9 @@ Partial Public Class FormVspMedir
     Private Const IMP_ENCABEZADO_HEIGHT As Integer = 36
     Private Const IMP_PIE_HEIGHT As Integer = 32
     Private Const IMP_MARGEN As Integer = 10
-    Private Const IMP_TITULO_HEIGH As Integer = 32
+    Private Const IMP_TITULO_HEIGHT As Integer = 32
     Private Const IMP_HEADER_HEIGHT As Integer = 28
-    Private Const IMP_ITEM_HEIGH As Integer = 24
+    Private Const IMP_ITEM_HEIGHT As Integer = 24
 
 #End Region
 
@@ -1239,7 +1239,7 @@ Partial Public Class FormVspMedir
                                     Else 'AGREGAR EL ANALISIS AL PASO
                                         AnlDePaso.Anls.Add(AnlData)
                                         ' Growing the shared count keeps enough samples for every
-                                        ' analysis that reads this capture. GuardarMedidion later
+                                        ' analysis that reads this capture. GuardarMedicion later
                                         ' takes each analysis's own amount from it.
                                         If PasoDeAnalisis.CantidadDeMuestras > AnlDePaso.Pfo.CantidadDeMuestras Then
                                             AnlDePaso.Pfo.CantidadDeMuestras = PasoDeAnalisis.CantidadDeMuestras
@@ -1268,7 +1268,7 @@ Partial Public Class FormVspMedir
                             End If
 
                             'ACTUALIZAR EL ITEM CON LOS DATOS NECESARIOS PARA ESTABLECER SI ESTA LISTO O NO PARA MEDIR
-                            PntItem.FrecuenciaDeMuetreoMaxima = FrecuenciaDeMuestreoMaxima
+                            PntItem.FrecuenciaDeMuestreoMaxima = FrecuenciaDeMuestreoMaxima
                         End If
                     End If
                     PuntoI += 1
@@ -1713,7 +1713,7 @@ Partial Public Class FormVspMedir
                 ' Capture results are stored only after the dialog returns OK. Each item's own
                 ' checks decide whether its analysis is kept.
                 For Each AnlItem As AnalisisItem In ChekedItems
-                    AnlItem.Analisis.GuardarMedidion()
+                    AnlItem.Analisis.GuardarMedicion()
                 Next
             End If
         End If
@@ -1986,7 +1986,7 @@ Partial Public Class FormVspMedir
 
         Dim EncabezadoLugar As New Rectangle(e.MarginBounds.X, e.MarginBounds.Y, e.MarginBounds.Width, IMP_ENCABEZADO_HEIGHT)
         Dim PieLugar As New Rectangle(e.MarginBounds.X, e.MarginBounds.Bottom - IMP_PIE_HEIGHT, e.MarginBounds.Width, IMP_PIE_HEIGHT)
-        Dim TituloLugar As New Rectangle(e.MarginBounds.X + IMP_MARGEN, EncabezadoLugar.Bottom + IMP_MARGEN, e.MarginBounds.Width - 2 * IMP_MARGEN, IMP_TITULO_HEIGH)
+        Dim TituloLugar As New Rectangle(e.MarginBounds.X + IMP_MARGEN, EncabezadoLugar.Bottom + IMP_MARGEN, e.MarginBounds.Width - 2 * IMP_MARGEN, IMP_TITULO_HEIGHT)
         Dim HeaderLugar As New Rectangle(e.MarginBounds.X + IMP_MARGEN, TituloLugar.Bottom + IMP_MARGEN, e.MarginBounds.Width - 2 * IMP_MARGEN, IMP_HEADER_HEIGHT)
         ' The item area stops 20 units above the footer.
         Dim ItemsLugar As Rectangle = New Rectangle(e.MarginBounds.X + IMP_MARGEN, HeaderLugar.Bottom, e.MarginBounds.Width - 2 * IMP_MARGEN, PieLugar.Top - HeaderLugar.Bottom - 20)
@@ -2004,7 +2004,7 @@ Partial Public Class FormVspMedir
 
     ''' <summary>
     ''' The page count is computed once per print job, on the first page. 24 is one row's height,
-    ''' IMP_ITEM_HEIGH. For example, a height of 600 gives 25 rows per page, so 60 points need 3
+    ''' IMP_ITEM_HEIGHT. For example, a height of 600 gives 25 rows per page, so 60 points need 3
     ''' pages. An empty list still prints one page.
     ''' </summary>
     Private Sub SetCantidadDePaginas(ByVal Alto As Integer)
@@ -2097,7 +2097,7 @@ Partial Public Class FormVspMedir
 
         Dim ItemIndex As Integer = 0
         For Index As Integer = IndexI To IndexE - 1
-            Dim ItemLugar As New Rectangle(Lugar.X, Lugar.Y + ItemIndex * IMP_ITEM_HEIGH, Lugar.Width, IMP_ITEM_HEIGH)
+            Dim ItemLugar As New Rectangle(Lugar.X, Lugar.Y + ItemIndex * IMP_ITEM_HEIGHT, Lugar.Width, IMP_ITEM_HEIGHT)
             Dim Item As ListViewItem = LV_Rutas.Items(Index)
             If (ItemIndex And 1) = 0 Then
                 PrintItem(g, ItemLugar, CType(Item, PuntoItem), Brushes.White)

@@ -1,7 +1,3 @@
-Imports System.Windows.Forms
-Imports VSP.Service
-
-
 Public Class FormEscalaMaxMin
     Inherits System.Windows.Forms.Form
 

@@ -693,7 +693,7 @@ Public Class FormMain
             If FrmR.ShowDialog() <> DialogResult.OK Then
                 Return
             Else
-                RutaIdx = FrmR.SeletedRutaIndex
+                RutaIdx = FrmR.SelectedRutaIndex
             End If
         End If
 

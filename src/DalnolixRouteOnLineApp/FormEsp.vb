@@ -614,7 +614,7 @@ Public Class FormEsp
 
     End Sub
 
-    Private Sub TSMI_EscalaAmpLin_Click_(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSMI_EscalaAmpLin.Click
+    Private Sub TSMI_EscalaAmpLin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSMI_EscalaAmpLin.Click
 
         DEsp.EscalaAmp = DEspectro.EscAmp.Lineal
 
