@@ -194,7 +194,7 @@ Partial Public Class DEspectro
 
     Public Sub ZoomMas()
         If m_EscalaAmp = EscAmp.Lineal Then
-            EjeYMax = GetPreviusEscala(EjeYMax) 'Lin : Decreciente
+            EjeYMax = GetPreviousEscala(EjeYMax) 'Lin : Decreciente
         ElseIf m_EscalaAmp = EscAmp.Logaritmica Then
             ' At least one decade is always kept between the top and the fixed bottom of the log
             ' axis.
@@ -235,7 +235,7 @@ Partial Public Class DEspectro
     ''' Mirror of GetNextEscala: returns the first scale strictly below the value, or 1e-6 if none
     ''' is smaller. Example: 3 gives 2, and 2 gives 1.
     ''' </summary>
-    Private Function GetPreviusEscala(ByVal ValorActual As Single) As Single
+    Private Function GetPreviousEscala(ByVal ValorActual As Single) As Single
         Dim iEscala As Integer = 18
         Dim Escala As Single
 

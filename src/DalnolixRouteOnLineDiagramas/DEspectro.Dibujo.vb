@@ -398,12 +398,12 @@ Partial Public Class DEspectro
         ' The band may have been dragged in either direction. When both ends are equal, nothing is
         ' drawn.
         If Xsup > Xinf Then
-            g.FillRectangle(New SolidBrush(Preferencias.GetColorSelectorTrasparente), _
+            g.FillRectangle(New SolidBrush(Preferencias.GetColorSelectorTransparente), _
                             Xinf, 0, Xsup - Xinf, H)
         End If
 
         If Xinf > Xsup Then
-            g.FillRectangle(New SolidBrush(Preferencias.GetColorSelectorTrasparente), _
+            g.FillRectangle(New SolidBrush(Preferencias.GetColorSelectorTransparente), _
                             Xsup, 0, Xinf - Xsup, H)
         End If
     End Sub

@@ -406,7 +406,7 @@ Public Class DFormaDeOnda
     Sub ZoomMas()
         ' Zooming in means a smaller EjeYMax: 5 steps to 2, 2 to 1, and 1 to 0.5. A value
         ' outside the series goes to the next lower one, so 3 becomes 2.
-        Dim SigEsc As Single = GetPreviusEscala(EjeYMax)
+        Dim SigEsc As Single = GetPreviousEscala(EjeYMax)
         If EjeYMax <> SigEsc Then
             EjeYMax = SigEsc
             Refresh()
@@ -439,7 +439,7 @@ Public Class DFormaDeOnda
     ''' Returns the largest series value below ValorActual, scanning down from 1e6. At or below
     ''' 1e-6 it returns 1e-6.
     ''' </summary>
-    Private Function GetPreviusEscala(ByVal ValorActual As Single) As Single
+    Private Function GetPreviousEscala(ByVal ValorActual As Single) As Single
         Dim Nuevo As Single
         For ind As Integer = 18 To -18 Step -1 'De 1'000.000 A 0.000001
             Nuevo = GetEscala(ind)
@@ -2375,10 +2375,10 @@ Public Class DFormaDeOnda
         Dim X1 As Single = (m_SelectorX1 - m_EjeXMin) * W / WF
         Dim X2 As Single = (m_SelectorX2 - m_EjeXMin) * W / WF
         If X2 > X1 Then
-            g.FillRectangle(New SolidBrush(Preferencias.GetColorSelectorTrasparente()), X1, -H / 2, X2 - X1, H)
+            g.FillRectangle(New SolidBrush(Preferencias.GetColorSelectorTransparente()), X1, -H / 2, X2 - X1, H)
         End If
         If X1 > X2 Then
-            g.FillRectangle(New SolidBrush(Preferencias.GetColorSelectorTrasparente()), X2, -H / 2, X1 - X2, H)
+            g.FillRectangle(New SolidBrush(Preferencias.GetColorSelectorTransparente()), X2, -H / 2, X1 - X2, H)
         End If
     End Sub
     ''' <summary>

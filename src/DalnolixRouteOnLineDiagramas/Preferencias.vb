@@ -83,7 +83,7 @@ Public Class Preferencias
     ''' Gets mesh translucid color
     ''' </summary>
     ''' <returns></returns>
-    Public Shared Function GetColorSelectorTrasparente() As Color
+    Public Shared Function GetColorSelectorTransparente() As Color
         ' Alpha 64 out of 255 gives roughly 25% opacity. The selector's RGB is kept and its
         ' own alpha is replaced.
         Return Color.FromArgb(64, m_ColorSelector.R, m_ColorSelector.G, m_ColorSelector.B)
