@@ -110,7 +110,7 @@ Class EscalaBox
 
         ElseIf e.KeyCode = Keys.Down Then
             e.Handled = True
-            Value = GetPreviusEscala(Value)
+            Value = GetPreviousEscala(Value)
 
         ElseIf e.KeyCode = Keys.Up Then
             e.Handled = True
@@ -159,7 +159,7 @@ Class EscalaBox
             Value = GetNextEscala(Value)
 
         ElseIf e.Delta < 0 Then
-            Value = GetPreviusEscala(Value)
+            Value = GetPreviousEscala(Value)
 
         End If
     End Sub
@@ -322,7 +322,7 @@ Class EscalaBox
     ''' Mirror of GetNextEscala: returns the largest series value below ValorActual. Example: 1.3
     ''' gives 1.2, and with DecadaInc 350 gives 100.
     ''' </summary>
-    Private Function GetPreviusEscala(ByVal ValorActual As Decimal) As Decimal
+    Private Function GetPreviousEscala(ByVal ValorActual As Decimal) As Decimal
 
         Dim Escala As Decimal
 

@@ -722,18 +722,18 @@ Public Class FormMain
         End If
     End Sub
     Private Sub RutasGuardarComo()
-        Dim DirName As String, FileName As String, TYMP As Date
+        Dim DirName As String, FileName As String, FechaDeMedicion As Date
 
 
         If m_VcdFile Is Nothing Then Return
 
         DirName = IO.Path.GetDirectoryName(m_VcdFileName)
         FileName = IO.Path.GetFileNameWithoutExtension(m_VcdFileName)
-        TYMP = GetFechaDeMedicion()
+        FechaDeMedicion = GetFechaDeMedicion()
         ' Any trailing stamp (a space, six digits, "@", six digits) is removed before the newest
         ' measurement time is appended as " HHmmss@ddMMyy", so repeated saves do not stack stamps.
         ' Ticks is 0 only when no point has been measured, and the name is then kept as it is.
-        If TYMP.Ticks > 0 Then FileName = System.Text.RegularExpressions.Regex.Replace(FileName, "\s\d{6}@\d{6}$", String.Empty) & TYMP.ToString(" HHmmss@ddMMyy")
+        If FechaDeMedicion.Ticks > 0 Then FileName = System.Text.RegularExpressions.Regex.Replace(FileName, "\s\d{6}@\d{6}$", String.Empty) & FechaDeMedicion.ToString(" HHmmss@ddMMyy")
 
         If Not DirName Is Nothing AndAlso IO.Directory.Exists(DirName) Then SFD_FileSave.InitialDirectory = DirName
         SFD_FileSave.FileName = FileName & ".VCD"
@@ -911,15 +911,15 @@ Public Class FormMain
 
     Private Function GetFechaDeMedicion() As Date
         ' Date(0) marks "no measurement", and RutasGuardarComo tests Ticks > 0 for it.
-        Dim TYMP As Date = New Date(0)
+        Dim FechaDeMedicion As Date = New Date(0)
 
         For Each Pnt As Punto In m_VcdFile.Puntos
             With Pnt
-                If .MedicionRealizada AndAlso Date.Compare(.Fecha, TYMP) > 0 Then TYMP = .Fecha
+                If .MedicionRealizada AndAlso Date.Compare(.Fecha, FechaDeMedicion) > 0 Then FechaDeMedicion = .Fecha
             End With
         Next
 
-        Return TYMP
+        Return FechaDeMedicion
     End Function
 
 #End Region

@@ -167,7 +167,7 @@ Partial Public Class FormVspMedir
         Private m_Chn As Integer
         Private m_SensorReady As Boolean = False
         Private m_SensorToolTipText As String
-        Private m_SensorToolTipTittle As String
+        Private m_SensorToolTipTitle As String
         Private m_FrecuenciaDeMuestreoMaxima As Single = 0.0F
         ''' <summary>
         ''' -1 means no reading. The setters show "----" for any negative value.
@@ -221,7 +221,7 @@ Partial Public Class FormVspMedir
             End If
 
             m_SensorReady = False
-            m_SensorToolTipTittle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", SensorId, m_VspIdx, m_Chn)
+            m_SensorToolTipTitle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", SensorId, m_VspIdx, m_Chn)
             m_SensorToolTipText = "Melrerix desconectado."
         End Sub
 
@@ -283,12 +283,12 @@ Partial Public Class FormVspMedir
             End Set
         End Property
 
-        Public Property SensorToolTipTittle() As String
+        Public Property SensorToolTipTitle() As String
             Get
-                Return m_SensorToolTipTittle
+                Return m_SensorToolTipTitle
             End Get
             Set(ByVal value As String)
-                m_SensorToolTipTittle = value
+                m_SensorToolTipTitle = value
             End Set
         End Property
 
@@ -1137,7 +1137,7 @@ Partial Public Class FormVspMedir
             Dim TlTp As New ToolTip
             TlTp.IsBalloon = True
             TlTp.ToolTipIcon = ToolTipIcon.Error
-            TlTp.ToolTipTitle = Item.SensorToolTipTittle
+            TlTp.ToolTipTitle = Item.SensorToolTipTitle
             TlTp.Show(String.Empty, LV_Rutas, 0)
             TlTp.Show(Item.SensorToolTipText, LV_Rutas, e.X, e.Y, 5000)
             TlTp.Show(Item.SensorToolTipText, LV_Rutas, e.X, e.Y, 5000)
@@ -1560,31 +1560,31 @@ Partial Public Class FormVspMedir
 
                 If Vsp.ConnectionStatus <> VspService.CxStatus.Conectado Then
                     It.SensorReady = False
-                    It.SensorToolTipTittle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
+                    It.SensorToolTipTitle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
                     It.SensorToolTipText = "Melrerix desconectado."
                 ElseIf Chn >= Vsp.GetChnCount() Then
                     It.SensorReady = False
-                    It.SensorToolTipTittle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
+                    It.SensorToolTipTitle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
                     It.SensorToolTipText = "Canal no disponible." & ControlChars.NewLine & "Verifique el modelo del Melrerix configurado."
                 ElseIf Vsp.GetChnTipoDeSensor(Chn) = VspService.TipoDeSensor.None Then
                     It.SensorReady = False
-                    It.SensorToolTipTittle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
+                    It.SensorToolTipTitle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
                     It.SensorToolTipText = "Canal deshabilitado." & ControlChars.NewLine & "Utilice el Confix para habilitar el canal " & It.Channel.ToString() & "."
                 ElseIf Vsp.GetChnTipoDeSensor(Chn) <> VspService.TipoDeSensor.Acelerometro Then
                     It.SensorReady = False
-                    It.SensorToolTipTittle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
+                    It.SensorToolTipTitle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
                     It.SensorToolTipText = "Tipo de sensor incorrecto." & ControlChars.NewLine & "Utilice el Confix para seleccionar un acelerómetro en el tipo de sensor del canal " & It.Channel.ToString() & "."
                 ElseIf Vsp.GetFrecuenciaDeMuestreo() <> 24000.0F Then
                     It.SensorReady = False
-                    It.SensorToolTipTittle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
+                    It.SensorToolTipTitle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
                     It.SensorToolTipText = "Frecuencia de muetreo incorrecta." & ControlChars.NewLine & "Utilice el Confix para seleccionar 24kHz en el frecuencia de muetreo y verificar las frecuencias máximas de medición."
                 ElseIf Vsp.GetChnReady(Chn) = False Then
                     It.SensorReady = False
-                    It.SensorToolTipTittle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
+                    It.SensorToolTipTitle = String.Format("Sesor {0}, Melrerix{1}, Canal {2}", It.SensorId, It.VspIndex, It.Channel)
                     It.SensorToolTipText = "Falla de sensor." & ControlChars.NewLine & "Verifique la conexión del acelerómetro del canal  " & It.Channel.ToString() & "."
                 Else
                     It.SensorReady = True
-                    It.SensorToolTipTittle = ""
+                    It.SensorToolTipTitle = ""
                     It.SensorToolTipText = ""
                 End If
 
@@ -1637,7 +1637,7 @@ Partial Public Class FormVspMedir
     ''' stops both analyzers and returns without saving anything or closing this form.
     ''' </summary>
     Private Sub B_Medir_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles B_Medir.Click
-        Dim ChekedItems As New List(Of ListViewItem)
+        Dim CheckedItems As New List(Of ListViewItem)
         Dim AnalisisDiferentes As Integer = 0
         Dim Vsp1Ready As Boolean = False
         Dim Vsp2Ready As Boolean = False
@@ -1655,7 +1655,7 @@ Partial Public Class FormVspMedir
                     AnlPaso.Pfo.Init()
                     Dim AnlItem As New AnalisisItem(1, AnalisisIndex, AnlPaso, AnalisisDiferentes)
                     m_Vsp1AnlItems.Add(AnlItem)
-                    ChekedItems.Add(AnlItem)
+                    CheckedItems.Add(AnlItem)
                     Vsp1Ready = True
                 End If
             Next
@@ -1674,23 +1674,23 @@ Partial Public Class FormVspMedir
                     AnlPaso.Pfo.Init()
                     Dim AnlItem As New AnalisisItem(2, AnalisisIndex, AnlPaso, AnalisisDiferentes)
                     m_Vsp2AnlItems.Add(AnlItem)
-                    ChekedItems.Add(AnlItem)
+                    CheckedItems.Add(AnlItem)
                     Vsp2Ready = True
                 End If
             Next
         Next
 
         Dim FechaDeMedicion As Date = Now()
-        Dim ItemsCheked As Integer = 0
+        Dim ItemsChecked As Integer = 0
         For Each Item As PuntoItem In LV_Rutas.Items
             If Item.Checked Then
                 Item.TomarMedicion()
-                ItemsCheked += 1
+                ItemsChecked += 1
             End If
         Next
         ' Checked points are required, not checked analyses. A point with no usable analysis can
         ' still be measured from its live readings alone.
-        If ItemsCheked = 0 Then
+        If ItemsChecked = 0 Then
             MsgBox("Seleccione al menos un punto para medir", MsgBoxStyle.Exclamation, AppService.Name)
             Exit Sub
         End If
@@ -1698,13 +1698,13 @@ Partial Public Class FormVspMedir
 
         ' With checked points but no analyses, the progress dialog is skipped and only the
         ' snapshot readings are saved.
-        If ChekedItems.Count > 0 Then
+        If CheckedItems.Count > 0 Then
             m_Vsp1PasoIndex = 0
             m_Vsp2PasoIndex = 0
             m_Vsp1Midiendo = True
             m_Vsp2Midiendo = True
 
-            m_FormProgress = New FormVspProgress(ChekedItems, Vsp1Ready, Vsp2Ready)
+            m_FormProgress = New FormVspProgress(CheckedItems, Vsp1Ready, Vsp2Ready)
             If m_FormProgress.ShowDialog() <> Windows.Forms.DialogResult.OK Then
                 Vsp1.PFdoStop()
                 Vsp2.PFdoStop()
@@ -1712,7 +1712,7 @@ Partial Public Class FormVspMedir
             Else
                 ' Capture results are stored only after the dialog returns OK. Each item's own
                 ' checks decide whether its analysis is kept.
-                For Each AnlItem As AnalisisItem In ChekedItems
+                For Each AnlItem As AnalisisItem In CheckedItems
                     AnlItem.Analisis.GuardarMedicion()
                 Next
             End If

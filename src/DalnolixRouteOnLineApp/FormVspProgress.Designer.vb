@@ -53,7 +53,7 @@ Partial Class FormVspProgress
         Me.SB_Progreso = New System.Windows.Forms.ToolStrip()
         Me.L_TiempoText = New System.Windows.Forms.ToolStripLabel()
         Me.L_TiempoValue = New System.Windows.Forms.ToolStripLabel()
-        Me.L_PrgSeperador = New System.Windows.Forms.ToolStripSeparator()
+        Me.L_PrgSeparador = New System.Windows.Forms.ToolStripSeparator()
         Me.L_AnalisisText = New System.Windows.Forms.ToolStripLabel()
         Me.L_AnalisisValue = New System.Windows.Forms.ToolStripLabel()
         Me.SB_Melrerixs.SuspendLayout()
@@ -259,7 +259,7 @@ Partial Class FormVspProgress
         Me.SB_Progreso.CanOverflow = False
         Me.SB_Progreso.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
         Me.SB_Progreso.ImageScalingSize = New System.Drawing.Size(20, 20)
-        Me.SB_Progreso.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.L_TiempoText, Me.L_TiempoValue, Me.L_PrgSeperador, Me.L_AnalisisText, Me.L_AnalisisValue})
+        Me.SB_Progreso.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.L_TiempoText, Me.L_TiempoValue, Me.L_PrgSeparador, Me.L_AnalisisText, Me.L_AnalisisValue})
         Me.SB_Progreso.Location = New System.Drawing.Point(0, 40)
         Me.SB_Progreso.Name = "SB_Progreso"
         Me.SB_Progreso.Size = New System.Drawing.Size(1173, 40)
@@ -282,10 +282,10 @@ Partial Class FormVspProgress
         Me.L_TiempoValue.Text = "00:00"
         Me.L_TiempoValue.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
-        'L_PrgSeperador
+        'L_PrgSeparador
         '
-        Me.L_PrgSeperador.Name = "L_PrgSeperador"
-        Me.L_PrgSeperador.Size = New System.Drawing.Size(6, 40)
+        Me.L_PrgSeparador.Name = "L_PrgSeparador"
+        Me.L_PrgSeparador.Size = New System.Drawing.Size(6, 40)
         '
         'L_AnalisisText
         '
@@ -354,7 +354,7 @@ Partial Class FormVspProgress
     Private WithEvents SB_Progreso As System.Windows.Forms.ToolStrip
     Private WithEvents L_TiempoText As System.Windows.Forms.ToolStripLabel
     Private WithEvents L_TiempoValue As System.Windows.Forms.ToolStripLabel
-    Private WithEvents L_PrgSeperador As System.Windows.Forms.ToolStripSeparator
+    Private WithEvents L_PrgSeparador As System.Windows.Forms.ToolStripSeparator
     Private WithEvents L_AnalisisText As System.Windows.Forms.ToolStripLabel
     Private WithEvents L_AnalisisValue As System.Windows.Forms.ToolStripLabel
     Private WithEvents L_VspSeparador As System.Windows.Forms.ToolStripSeparator

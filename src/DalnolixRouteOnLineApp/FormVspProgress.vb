@@ -341,7 +341,7 @@ Partial Public Class FormVspProgress
         '
         ' Barra de progreso de los Analisis
         '
-        PW = SB_Progreso.Width - L_TiempoText.Width - L_PrgSeperador.Width - L_AnalisisText.Width - 5
+        PW = SB_Progreso.Width - L_TiempoText.Width - L_PrgSeparador.Width - L_AnalisisText.Width - 5
         PW = PW / 2
         If PW > 15 Then
             L_TiempoValue.Width = PW

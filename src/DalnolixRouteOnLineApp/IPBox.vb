@@ -29,7 +29,7 @@ Friend Class IPBox
 #Region " declaraciones de eventos "
 
         Public Delegate Sub NextIPFieldBoxEventHandler(ByVal SelectAll As Boolean)
-        Public Delegate Sub PreviusIPFieldBoxEventHandler(ByVal Delete As Boolean, ByVal SelectAll As Boolean)
+        Public Delegate Sub PreviousIPFieldBoxEventHandler(ByVal Delete As Boolean, ByVal SelectAll As Boolean)
         Public Delegate Sub GoHomeEventHandler()
         Public Delegate Sub GoEndEventHandler()
         Public Delegate Sub OnFieldOutOfRangeEventHandler(ByVal Minimo As Integer, ByVal Maximo As Integer)
@@ -40,7 +40,7 @@ Friend Class IPBox
 #Region " evento de pase al siguiente campo "
 
         Public Event NextIPFieldBox As NextIPFieldBoxEventHandler
-        Public Event PreviusIPFieldBox As PreviusIPFieldBoxEventHandler
+        Public Event PreviousIPFieldBox As PreviousIPFieldBoxEventHandler
         Public Event GoHome As GoHomeEventHandler
         Public Event GoEnd As GoEndEventHandler
         Public Event OnFieldOutOfRange As OnFieldOutOfRangeEventHandler
@@ -98,9 +98,9 @@ Friend Class IPBox
                 End If
             ElseIf Key = Windows.Forms.Keys.Left Or Key = Windows.Forms.Keys.Up Then
                 If Modificador = Windows.Forms.Keys.Control Then
-                    If m_UsrChange Then RaiseEvent PreviusIPFieldBox(False, True)
+                    If m_UsrChange Then RaiseEvent PreviousIPFieldBox(False, True)
                 ElseIf Me.SelectionLength = 0 AndAlso Me.SelectionStart = 0 Then
-                    If m_UsrChange Then RaiseEvent PreviusIPFieldBox(False, False)
+                    If m_UsrChange Then RaiseEvent PreviousIPFieldBox(False, False)
                 End If
             ElseIf Key = Windows.Forms.Keys.Right Or Key = Windows.Forms.Keys.Down Then
                 If Modificador = Windows.Forms.Keys.Control Then
@@ -112,7 +112,7 @@ Friend Class IPBox
                 ' Backspace at the start of a field goes back and deletes the last digit of the
                 ' previous field (Delete=True).
                 If Me.SelectionStart = 0 AndAlso Me.SelectionLength = 0 Then
-                    If m_UsrChange Then RaiseEvent PreviusIPFieldBox(True, False)
+                    If m_UsrChange Then RaiseEvent PreviousIPFieldBox(True, False)
                 End If
             ElseIf Key = Windows.Forms.Keys.Home Then
                 If m_UsrChange Then RaiseEvent GoHome()
@@ -390,7 +390,7 @@ Friend Class IPBox
     ''' Setting Text here makes the field one digit shorter than before, so its TextChanged never
     ''' reaches MaxLength and does not advance again.
     ''' </summary>
-    Private Sub TB_IP0_PreviusIPFieldBox(ByVal Delete As Boolean, ByVal SelectAll As Boolean) Handles TB_IP0.PreviusIPFieldBox
+    Private Sub TB_IP0_PreviousIPFieldBox(ByVal Delete As Boolean, ByVal SelectAll As Boolean) Handles TB_IP0.PreviousIPFieldBox
         m_FocusFlag = False
         Me.TB_IP1.Focus()
         m_FocusFlag = True
@@ -414,7 +414,7 @@ Friend Class IPBox
         End If
     End Sub
 
-    Private Sub TB_IP1_PreviusIPFieldBox(ByVal Delete As Boolean, ByVal SelectAll As Boolean) Handles TB_IP1.PreviusIPFieldBox
+    Private Sub TB_IP1_PreviousIPFieldBox(ByVal Delete As Boolean, ByVal SelectAll As Boolean) Handles TB_IP1.PreviousIPFieldBox
         m_FocusFlag = False
         Me.TB_IP2.Focus()
         m_FocusFlag = True
@@ -439,7 +439,7 @@ Friend Class IPBox
 
     End Sub
 
-    Private Sub TB_IP2_PreviusIPFieldBox(ByVal Delete As Boolean, ByVal SelectAll As Boolean) Handles TB_IP2.PreviusIPFieldBox
+    Private Sub TB_IP2_PreviousIPFieldBox(ByVal Delete As Boolean, ByVal SelectAll As Boolean) Handles TB_IP2.PreviousIPFieldBox
         m_FocusFlag = False
         Me.TB_IP3.Focus()
         m_FocusFlag = True
