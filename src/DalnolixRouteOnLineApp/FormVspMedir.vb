@@ -921,9 +921,9 @@ Partial Public Class FormVspMedir
             Dim SensorReady As Boolean = CType(e.Item, PuntoItem).SensorReady
             Dim StsImg As Image
             If SensorReady Then
-                StsImg = IL_SensorStatus.Images(1)
+                StsImg = IL_SensorStatus.Images(EState.Verde)
             Else
-                StsImg = IL_SensorStatus.Images(0)
+                StsImg = IL_SensorStatus.Images(EState.Gris)
             End If
             Dim StsImgBounds As New Rectangle(e.Bounds.X + 2, CInt(e.Bounds.Y + (e.Bounds.Height - StsImg.Height) / 2.0#), StsImg.Size.Width, StsImg.Size.Height)
             Dim StsTxtBounds As New RectangleF(e.Bounds.X + 4 + StsImg.Size.Width, e.Bounds.Y, e.Bounds.Width - 4 - StsImg.Size.Width, e.Bounds.Height)
