@@ -84,7 +84,7 @@ namespace Dalnolix.Melrerix.Service
         private List<Entities.FdoConfig> m_PFdoCfg;
 
 
-        unsafe private void ReleaseResources()
+        private void ReleaseResources()
         {
             // Disconnect still uses the critical sections, so it must run before they are deleted.
             Disconnect();
@@ -298,7 +298,7 @@ namespace Dalnolix.Melrerix.Service
             return ret;
         }
 
-        unsafe private void VspFdoSetResultado(int Value)
+        private void VspFdoSetResultado(int Value)
         {
             foreach (var it in m_PFdoCfg)
             {
