@@ -144,7 +144,7 @@ Partial Public Class DEspectro
 
         'ArmonicosFrec
         If m_CursorArmVisible Then
-            For i = 0 To 14
+            For i = 0 To CURSOR_MAX_ARM - 1
                 ' Harmonics above m_Fsup clamp to m_Xmax, so a click at the right edge picks the
                 ' lowest harmonic past the range.
                 x = GetXFromFrec(m_CursorArmFrec * (i + 1))
@@ -378,7 +378,7 @@ Partial Public Class DEspectro
         If m_RefCursorPic.Visible Then Me.Invalidate(m_RefCursorPic.Rec)
         If m_RefEtiquetas.Visible Then Me.Invalidate(m_RefEtiquetas.Rec)
         If m_CursorArmDibujado Then
-            For i As Integer = 0 To 14
+            For i As Integer = 0 To CURSOR_MAX_ARM - 1
                 Me.Invalidate(New Rectangle(m_CursorArmPosX(i) - 1, m_Ymin, 3, Alto))
                 Me.Invalidate(New Rectangle(m_CursorArmValorX(i) - 5, m_CursorArmValorY(i) - 5, 10, 10))
             Next
@@ -393,7 +393,7 @@ Partial Public Class DEspectro
         If m_RefCursorPic.Visible Then Me.Invalidate(m_RefCursorPic.Rec)
         If m_RefEtiquetas.Visible Then Me.Invalidate(m_RefEtiquetas.Rec)
         If m_CursorArmDibujado Then
-            For i As Integer = 0 To 14
+            For i As Integer = 0 To CURSOR_MAX_ARM - 1
                 Me.Invalidate(New Rectangle(m_CursorArmPosX(i) - 1, m_Ymin, 3, Alto))
                 Me.Invalidate(New Rectangle(m_CursorArmValorX(i) - 5, m_CursorArmValorY(i) - 5, 10, 10))
             Next
@@ -412,7 +412,7 @@ Partial Public Class DEspectro
         If m_RefEtiquetas.Visible Then Me.Invalidate(m_RefEtiquetas.Rec)
         If m_CursorBandasDibujado Then
             ' Six upper and six lower band lines with their value labels.
-            For i As Integer = 0 To 5
+            For i As Integer = 0 To CURSOR_MAX_BANDAS - 1
                 Me.Invalidate(New Rectangle(m_CursorBandasPosSupX(i) - 1, m_Ymin, 3, Alto))
                 Me.Invalidate(New Rectangle(m_CursorBandasPosInfX(i) - 1, m_Ymin, 3, Alto))
                 Me.Invalidate(New Rectangle(m_CursorBandasValorSupX(i) - 5, m_CursorBandasValorSupY(i) - 5, 10, 10))
@@ -429,7 +429,7 @@ Partial Public Class DEspectro
         If m_RefCursorPic.Visible Then Me.Invalidate(m_RefCursorPic.Rec)
         If m_RefEtiquetas.Visible Then Me.Invalidate(m_RefEtiquetas.Rec)
         If m_CursorBandasDibujado Then
-            For i As Integer = 0 To 5
+            For i As Integer = 0 To CURSOR_MAX_BANDAS - 1
                 Me.Invalidate(New Rectangle(m_CursorBandasPosSupX(i) - 1, m_Ymin, 3, Alto))
                 Me.Invalidate(New Rectangle(m_CursorBandasPosInfX(i) - 1, m_Ymin, 3, Alto))
                 Me.Invalidate(New Rectangle(m_CursorBandasValorSupX(i) - 5, m_CursorBandasValorSupY(i) - 5, 10, 10))

@@ -111,7 +111,7 @@ Partial Public Class DEspectro
             Next
         End If
 
-        If Puntos.Length < 4800 Then
+        If Puntos.Length < CANT_PUNTOS * 2 Then
             Try
                 g.DrawLines(p, Puntos)
             Catch ex As Exception
@@ -120,7 +120,7 @@ Partial Public Class DEspectro
             ' Above 4800 points the curve is reduced to about 2400 buckets. Each bucket keeps its
             ' highest and lowest point, so narrow peaks survive. Example: 10000 points gives Delta
             ' 4 and NP 2500, so PtosL has 5000 points.
-            Dim Delta As Integer = CInt(Math.Floor(Puntos.Length / 2400))
+            Dim Delta As Integer = CInt(Math.Floor(Puntos.Length / CANT_PUNTOS))
             Dim NP As Integer = CInt(Math.Ceiling(Puntos.Length / Delta))
             Dim pto As Integer
             Dim pto2 As Integer
@@ -273,7 +273,7 @@ Partial Public Class DEspectro
 
             ' Pass ii = 0 marks the carrier twice, once as upper and once as lower. Index 0 of
             ' both arrays is therefore the carrier, and the arrays need at least 6 entries.
-            For ii As Integer = 0 To 5
+            For ii As Integer = 0 To CURSOR_MAX_BANDAS - 1
                 FDeltaBnd = CInt(Math.Round((m_CursorBandasFrec + ii * m_CursorBandasDelta) / InterCuantificacion))
                 If FDeltaBnd >= 0 AndAlso FDeltaBnd < m_Lineas.Length Then
                     XF = (FDeltaBnd * InterCuantificacion - m_Finf) * FacX
@@ -323,7 +323,7 @@ Partial Public Class DEspectro
             Dim FArm As Integer
             p.Color = Preferencias.ColorCursorArm
 
-            For ii As Integer = 0 To 14
+            For ii As Integer = 0 To CURSOR_MAX_ARM - 1
                 FArm = CInt(Math.Round(m_CursorArmFrec * (ii + 1) / InterCuantificacion))
                 If FArm >= 0 And FArm < m_Lineas.Length Then
                     m_CursorArmValor(ii) = m_Lineas(FArm)
@@ -514,7 +514,7 @@ Partial Public Class DEspectro
 
                 ' Fc grows by one base frequency per pass, so pass ii is at (ii + 1) times the
                 ' base. Only the first line uses the main cursor style.
-                For ii As Integer = 0 To 14
+                For ii As Integer = 0 To CURSOR_MAX_ARM - 1
                     FCabs = CInt(W * (Fc - m_Finf) / (m_Fsup - m_Finf))
                     If Exportar = False Then m_CursorArmPosX(ii) = CInt(FCabs + m_Xmin)
                     If ii = 0 Then

@@ -372,9 +372,9 @@ Partial Public Class DEspectro
                 locIndex += 1
             Next i
         End If
-        ' Up to 80*60 = 4800 points are drawn one by one as a polyline. Above that, the trace is
+        ' Up to CANT_PUNTOS * 2 = 4800 points are drawn one by one as a polyline. Above that, the trace is
         ' thinned into a filled envelope.
-        If locPoints.Length < 80 * 60 Then
+        If locPoints.Length < CANT_PUNTOS * 2 Then
             'Cuando son pocos puntos lo dibujamos en una polilínea 
             Try
                 g.DrawLines(GraficoLapiz, locPoints)
@@ -384,7 +384,7 @@ Partial Public Class DEspectro
             ' Each group of at least two points is reduced to its maximum and its minimum. With
             ' 10000 points this gives floor(10000/2400) = 4 points per group, 2500 groups and 5000
             ' outline points.
-            Dim PuntosXGrupo = CInt(Math.Floor(locPoints.Length / (60 * 40)))
+            Dim PuntosXGrupo = CInt(Math.Floor(locPoints.Length / CANT_PUNTOS))
             Dim CantidadGrupos As Integer = CInt(Math.Ceiling(locPoints.Length / PuntosXGrupo))
             ' The first half of Puntos holds each group's maximum from left to right. The second
             ' half holds the minima in reverse order, so the array runs along the upper envelope

@@ -127,7 +127,7 @@ Partial Public Class DEspectro
             Dim row As Integer = 2
             ' Rows 2 to 15 hold harmonics 2 to 15, so each row number equals its harmonic
             ' order.
-            For i As Integer = 1 To 14
+            For i As Integer = 1 To CURSOR_MAX_ARM - 1
                 m_RefCursorArm.FilaVisibles(row) = True
                 m_RefCursorArm(row, 0) = (i + 1).ToString
                 ' A negative amplitude marks a harmonic with no value, and its row is hidden.
@@ -190,7 +190,7 @@ Partial Public Class DEspectro
             m_RefCursorPic.Width(0, 2) = g.MeasureString(m_RefCursorPic(0, 2), Preferencias.Fuente).Width
             m_RefCursorPic(0, 3) = TxtAmp & " " & UnidadToString()
             m_RefCursorPic.Width(0, 3) = g.MeasureString(m_RefCursorPic(0, 3), Preferencias.Fuente).Width
-            For i As Integer = 1 To 10
+            For i As Integer = 1 To CURSOR_MAX_PICOS
                 Dim j As Integer = i - 1
                 m_RefCursorPic(i, 0) = (j + 1).ToString
                 m_RefCursorPic.Width(i, 0) = g.MeasureString(m_RefCursorPic(i, 0), Preferencias.Fuente).Width

@@ -576,10 +576,10 @@ Partial Public Class DEspectro
     Private m_RefCursor As New Tabla(4, 2)
 
     'Tabla de referencia del cursor armónico
-    Private m_RefCursorArm As New Tabla(16, 4)
+    Private m_RefCursorArm As New Tabla(CURSOR_MAX_ARM + 1, 4)
 
     'Tabla de referencia del cursor de Picos
-    Private m_RefCursorPic As New Tabla(11, 4)
+    Private m_RefCursorPic As New Tabla(CURSOR_MAX_PICOS + 1, 4)
 
     'Tabla de referencia del cursor de Bandas
     Private m_RefCursorBnd As New Tabla(3, 4)
