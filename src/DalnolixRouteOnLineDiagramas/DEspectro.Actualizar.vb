@@ -2,7 +2,6 @@ Option Explicit On
 Imports System.Math
 
 Partial Public Class DEspectro
-    Inherits System.Windows.Forms.UserControl
 
 #Region " Cursor "
 #Region " Propiedades "

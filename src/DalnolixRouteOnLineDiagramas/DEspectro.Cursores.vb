@@ -1,13 +1,6 @@
 Option Explicit On
 Partial Public Class DEspectro
-    Inherits System.Windows.Forms.UserControl
 
-
-#Region "Selector"
-
-#End Region
-#Region "VariablesDesplazar"
-#End Region
 #Region "Cursor"
 
     Public Event OnCursorFrecChanged As OnCursorFrecChangedEventHandler

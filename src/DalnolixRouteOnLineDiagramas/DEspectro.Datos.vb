@@ -2,7 +2,6 @@ Imports System.ComponentModel
 Imports System.Drawing.Drawing2D
 
 Partial Public Class DEspectro
-    Inherits UserControl
 
 #Region "Declaraciones"
 

@@ -1,7 +1,6 @@
 Imports System.Drawing.Drawing2D
 
 Partial Public Class DEspectro
-    Inherits UserControl
 
 #Region " Declaraciones "
     'Eje Y Amplitud

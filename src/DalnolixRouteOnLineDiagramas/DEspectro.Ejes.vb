@@ -1,5 +1,4 @@
 Partial Public Class DEspectro
-    Inherits System.Windows.Forms.UserControl
 
     Private Sub DibujarEjeF(ByVal g As Graphics, ByVal W As Single, ByVal H As Single)
         Dim i As Integer

@@ -1,7 +1,6 @@
 Imports System.Math
 
 Partial Public Class DEspectro
-    Inherits UserControl
 
     ''' <summary>
     ''' This method fills every side table with texts and column widths. Value columns are sized

@@ -1,5 +1,4 @@
 Partial Public Class DEspectro
-    Inherits System.Windows.Forms.UserControl
 
     Public Delegate Sub OnCursorVisibleChangedEventHandler()
 

@@ -4,7 +4,6 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 
 Partial Public Class DEspectro
-    Inherits System.Windows.Forms.UserControl
 
     Private Function BuscarFrecuenciaDeLaLineaMasCercana(ByVal p As Point) As Single
 

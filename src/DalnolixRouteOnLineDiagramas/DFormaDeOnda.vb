@@ -8,7 +8,6 @@ Imports System.Runtime.InteropServices
 ''' drive all mouse handling.
 ''' </summary>
 Public Class DFormaDeOnda
-    Inherits System.Windows.Forms.UserControl
 
 #Region "New"
 
