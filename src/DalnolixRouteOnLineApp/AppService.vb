@@ -37,10 +37,6 @@ Public Class Dsp
 
 #End Region
 
-#Region " Atributtes "
-
-#End Region
-
 #Region " Espectrometría "
 
     ''' <summary>

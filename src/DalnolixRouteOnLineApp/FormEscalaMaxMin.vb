@@ -1,5 +1,4 @@
 Public Class FormEscalaMaxMin
-    Inherits System.Windows.Forms.Form
 
     Public Sub New(ByVal Unidad As String)
         InitializeComponent()

@@ -3,7 +3,6 @@
 ''' </summary>
 ''' <remarks></remarks>
 Partial Public Class FormVspProgress
-    Inherits Form
 
 #Region "   Types"
     ''' <summary>
